@@ -185,7 +185,7 @@ Public Class BusinessLogic
       ' action and not modal) and the row's IsNotSuccess is true. Rows where IsNotSuccess is false
       ' never open on double click.
       If _
-      CBool(
+      (
         (.Grid_Columns.EditAssetCheckInButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.Enabled _
          OrElse .Grid_Columns.EditAssetCheckInButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.[ReadOnly] _
            AndAlso Not .Grid_Columns.EditAssetCheckInButton.IsDataAction _

@@ -89,7 +89,7 @@ Public Class DataBinder
                     End If
 
                     'Cannot save errored data if there are errors and no data left on the grid to save still exists. However, removing all ErrorRows from the Grid.ErrorData would prevent user from doing it again, so we set the grids IsDirty to True in this case.
-                    If CInt(.Grid.ErrorData.Rows.Count) > rowsNotFoundOnGrid.Count Then
+                    If .Grid.ErrorData.Rows.Count > rowsNotFoundOnGrid.Count Then
                         Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
                     Else
                         Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden

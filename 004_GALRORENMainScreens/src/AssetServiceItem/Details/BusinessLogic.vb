@@ -47,7 +47,7 @@ Namespace AssetServiceItem.Details
             ' cancelled.
             Dim dialogResult As ScreenResult = App.MainForm.OpenDialog(GetType(Screens.SalesOrderLine_StockLayerStockLocationID.Editor.Configuration),
                                                                     New Screens.SalesOrderLine_StockLayerStockLocationID.Editor.SpawnParameters() With {
-                                                                        .SalesOrderLineID = CType(_cfg.Fields.SalesOrderLineID, Integer?)
+                                                                        .SalesOrderLineID = _cfg.Fields.SalesOrderLineID
                                                                     })
             _cfg.Refresh()
         End Sub
@@ -60,7 +60,7 @@ Namespace AssetServiceItem.Details
             ' RefreshState disables this button when that ID or the order line is missing.
             Dim dialogResult As ScreenResult = App.MainForm.OpenDialog(GetType(Screens.AssetServiceItem.Editor.Configuration),
                                                                     New Screens.AssetServiceItem.Editor.SpawnParameters() With {
-                                                                        .AssetServiceItemID = CType(_cfg.Fields.NextAssetServiceItemID, Integer?)
+                                                                        .AssetServiceItemID = _cfg.Fields.NextAssetServiceItemID
                                                                     })
             _cfg.Refresh()
         End Sub

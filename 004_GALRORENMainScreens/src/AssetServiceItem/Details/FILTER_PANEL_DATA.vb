@@ -8,7 +8,7 @@ Friend Module FILTER_PANEL_DATA
     If fields.ServiceItemTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
       If ServiceItemTypeID_CACHEITEM Is Nothing Then
         Return False
-      ElseIf (Not (GALROREN.Common.Helpers.APSV.DataLayer.ServiceItemType.CacheExists(ServiceItemTypeID_CACHEITEM.CacheItemID)) Or CDate(ServiceItemTypeID_CACHEITEM.ExpiryDateTime) <= Date.Now) Then
+      ElseIf (Not (GALROREN.Common.Helpers.APSV.DataLayer.ServiceItemType.CacheExists(ServiceItemTypeID_CACHEITEM.CacheItemID)) Or ServiceItemTypeID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
         ' Cleared so later calls fail early.
         ServiceItemTypeID_CACHEITEM = Nothing
         Return False

@@ -5,7 +5,7 @@ Friend Module Grid_DATA
   Public Function IsValid() As Boolean
     If CacheItem Is Nothing Then
       Return False
-    ElseIf (Not (GALROREN.Common.Helpers.APSV.DataLayer.AssetServiceItem_List.CacheExists(CacheItem.CacheItemID)) Or CDate(CacheItem.ExpiryDateTime) <= Date.Now) Then
+    ElseIf (Not (GALROREN.Common.Helpers.APSV.DataLayer.AssetServiceItem_List.CacheExists(CacheItem.CacheItemID)) Or CacheItem.ExpiryDateTime <= Date.Now) Then
       ' Dropping a missing or expired entry makes later calls fail at the first check.
       CacheItem = Nothing
       Return False

@@ -163,7 +163,7 @@ Namespace AssetServiceItem.Editor
 
 				' Each value is read only when there is an item ID, because SCREENDATA.CacheItem
 				' is Nothing otherwise.
-				If .AssetServiceItemID.HasValue Then .AssetSerialNo = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERIALNO, True), String)
+				If .AssetServiceItemID.HasValue Then .AssetSerialNo = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERIALNO, True)
 				If .AssetServiceItemID.HasValue Then .CompositeTrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.COMPOSITETRAFFICLIGHTID, True)
 				If .AssetServiceItemID.HasValue Then .HasSoftwareCode = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.HASSOFTWARECODE, True), Boolean?)
 				If .AssetServiceItemID.HasValue Then .IsAllSIMRecoveryOrReplacement = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISALLSIMRECOVERYORREPLACEMENT, True), Boolean?)
@@ -201,7 +201,7 @@ Namespace AssetServiceItem.Editor
 				If .AssetServiceItemID.HasValue Then .SalesOrderLineID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SALESORDERLINEID, True)
 				If .AssetServiceItemID.HasValue Then .ServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SERVICEITEMID, True)
 				If .AssetServiceItemID.HasValue Then .SubsequentProcessedItemCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SUBSEQUENTPROCESSEDITEMCOUNT, True)
-				If .AssetServiceItemID.HasValue Then .AssetServiceItemStatusNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERVICEITEMSTATUSNAME, True), String)
+				If .AssetServiceItemID.HasValue Then .AssetServiceItemStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERVICEITEMSTATUSNAME, True)
 
 				' The list is loaded before SelectedValue is set below, so the stored answer ID
 				' has an entry to match.
@@ -209,7 +209,7 @@ Namespace AssetServiceItem.Editor
 				If Not SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM)
 				.CannibalisePartsYNAnswerIDComboBox.Initialize(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_YesNo.Fields.YNANSWERID, YNAnswer_YesNo.Fields.YNANSWERNAME)
 				If .AssetServiceItemID.HasValue Then .CannibalisePartsYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.CANNIBALISEPARTSYNANSWERID, True)
-				If .AssetServiceItemID.HasValue Then .CompositeFailureCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.COMPOSITEFAILURECODE, True), String)
+				If .AssetServiceItemID.HasValue Then .CompositeFailureCodeTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.COMPOSITEFAILURECODE, True)
 				' Events are suppressed here, so the box's own handlers do not fire. Without an
 				' item ID, any value already in the box is run through CalcProcessed directly and
 				' its message is shown. The two test result boxes below follow the same pattern.
@@ -217,13 +217,13 @@ Namespace AssetServiceItem.Editor
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.CompositeFailureCodeTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 				End If
-				If .AssetServiceItemID.HasValue Then .NotesTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.NOTES, True), String)
-				If .AssetServiceItemID.HasValue Then .PostTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.POSTTESTRESULTTEXT, True), String)
+				If .AssetServiceItemID.HasValue Then .NotesTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.NOTES, True)
+				If .AssetServiceItemID.HasValue Then .PostTestResultTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.POSTTESTRESULTTEXT, True)
 				If Not .AssetServiceItemID.HasValue AndAlso .PostTestResultTextTextBox.Value IsNot Nothing Then
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.PostTestResultTextTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 				End If
-				If .AssetServiceItemID.HasValue Then .PreTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.PRETESTRESULTTEXT, True), String)
+				If .AssetServiceItemID.HasValue Then .PreTestResultTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.PRETESTRESULTTEXT, True)
 				If Not .AssetServiceItemID.HasValue AndAlso .PreTestResultTextTextBox.Value IsNot Nothing Then
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.PreTestResultTextTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
@@ -235,9 +235,9 @@ Namespace AssetServiceItem.Editor
 				If Not SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM)
 				.RepairSuccessYNAnswerIDComboBox.Initialize(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_PassFail.Fields.YNANSWERID, YNAnswer_PassFail.Fields.YNANSWERNAME)
 				If .AssetServiceItemID.HasValue Then .RepairSuccessYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.REPAIRSUCCESSYNANSWERID, True)
-				If .AssetServiceItemID.HasValue Then .ServiceItemFullNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SERVICEITEMFULLNAME, True), String)
-				If .AssetServiceItemID.HasValue Then .SIMIMEINoTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SIMIMEINO, True), String)
-				If .AssetServiceItemID.HasValue Then .SoftwareCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SOFTWARECODE, True), String)
+				If .AssetServiceItemID.HasValue Then .ServiceItemFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SERVICEITEMFULLNAME, True)
+				If .AssetServiceItemID.HasValue Then .SIMIMEINoTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SIMIMEINO, True)
+				If .AssetServiceItemID.HasValue Then .SoftwareCodeTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SOFTWARECODE, True)
 
 				' IsDirty is cleared last so the values just loaded are not treated as unsaved
 				' edits.

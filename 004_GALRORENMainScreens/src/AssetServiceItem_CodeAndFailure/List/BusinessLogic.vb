@@ -243,7 +243,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
                ' Focus moves to the first child control of the content panel, so that panel must
                ' hold at least one control.
-               _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
+               _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
            End Sub
            Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
                App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)

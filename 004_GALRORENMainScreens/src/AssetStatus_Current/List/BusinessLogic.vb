@@ -219,8 +219,8 @@ Public Class BusinessLogic
 																		.AssetTypeID = CType(row.Value(Fields.Grid_Columns.AssetTypeID), Integer?),
 																		.CompositeOwnerClientID = CType(row.Value(Fields.Grid_Columns.OwnerClientID), Integer?),
 																		.ConsignmentClientID = CType(row.Value(Fields.Grid_Columns.ConsignmentClientID), Integer?),
-																		.DeliveryFromDate = CType(_cfg.Fields.ConsignmentArrivalFromDateFilterDatePicker.Value, Date?),
-																		.DeliveryToDate = CType(_cfg.Fields.ConsignmentArrivalToDateFilterDatePicker.Value, Date?),
+																		.DeliveryFromDate = _cfg.Fields.ConsignmentArrivalFromDateFilterDatePicker.Value,
+																		.DeliveryToDate = _cfg.Fields.ConsignmentArrivalToDateFilterDatePicker.Value,
 																		.FilterAssetStatusID = CType(row.Value(Fields.Grid_Columns.AssetStatusID), Integer?),
 																		.FilterServiceTypeID = _cfg.Fields.ServiceTypeIDFilterComboBox.SelectedValue,
 																		.ManufacturerID = CType(row.Value(Fields.Grid_Columns.ManufacturerID), Integer?)},
@@ -330,7 +330,7 @@ Public Class BusinessLogic
 		App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 		' Focus moves to the first control of the content panel so it does not stay on a control
 		' in the collapsed filter panel.
-		_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
+		_cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
 	End Sub
 
 	Public Sub ExpandFilterButton_Click(ByVal sender As Object,

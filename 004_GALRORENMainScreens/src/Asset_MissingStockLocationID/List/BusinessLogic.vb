@@ -229,7 +229,7 @@ Public Class BusinessLogic
             ' After collapsing, focus moves to the first control in the content panel so it does
             ' not stay on a hidden filter. This assumes the content panel holds at least one
             ' control.
-            .SelectNextControl(CType(.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
+            .SelectNextControl(.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
         End With
     End Sub
 

@@ -67,7 +67,7 @@ Namespace Asset_Overview.List
                     For Each row In fields.Grid.ErrorData.Rows
                         ' A Nothing AssetID marks a rejected insert, since only saved rows carry a
                         ' key.
-                        Dim AssetID = CType(CType(row, DataRow).Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName), Integer?)
+                        Dim AssetID = CType(row, DataRow).Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName)
                         If AssetID IsNot Nothing Then
                             Dim gridErrorRow = From row_FromGrid As DataRow In gridTable.AsEnumerable() Where row_FromGrid.Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName) = AssetID
                             Dim GridRowWithError = From row_FromGridWithError In gridErrorRow Select row_FromGridWithError

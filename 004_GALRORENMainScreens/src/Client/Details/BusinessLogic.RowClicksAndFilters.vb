@@ -22,7 +22,7 @@ Namespace Client.Details
       With _cfg.Fields
         ' AndAlso short-circuits, so the error flag is read only when the clicked column is the
         ' error button.
-        If CBool(column.Equals(ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORFLAG))) Then
+        If column.Equals(ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORFLAG)) Then
           ' A flagged row with empty error text still gets a message box, so the button never
           ' appears to do nothing.
           If row.Value(ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT) <> "" Then
@@ -42,7 +42,7 @@ Namespace Client.Details
                                                         column As RalnoRo.WinForms.Controls.Grids.GridColumn,
                                                         row As RalnoRo.WinForms.Controls.Grids.GridRow)
       With _cfg.Fields
-        If CBool(column.Equals(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORFLAG))) Then
+        If column.Equals(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORFLAG)) Then
           If row.Value(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT) <> "" Then
             RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(CStr(row.Value(ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT)))
           Else
@@ -59,7 +59,7 @@ Namespace Client.Details
                                                   column As RalnoRo.WinForms.Controls.Grids.GridColumn,
                                                   row As RalnoRo.WinForms.Controls.Grids.GridRow)
       With _cfg.Fields
-        If CBool(column.Equals(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORFLAG))) Then
+        If column.Equals(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORFLAG)) Then
           If row.Value(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORTEXT) <> "" Then
             RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(CStr(row.Value(ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORTEXT)))
           Else
@@ -77,7 +77,7 @@ Namespace Client.Details
                                                       column As RalnoRo.WinForms.Controls.Grids.GridColumn,
                                                       row As RalnoRo.WinForms.Controls.Grids.GridRow)
       With _cfg.Fields
-        If CBool(column.Equals(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORFLAG))) Then
+        If column.Equals(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORFLAG)) Then
           If row.Value(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORTEXT) <> "" Then
             RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(CStr(row.Value(ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORTEXT)))
           Else

@@ -63,14 +63,14 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientAssetModelCancelButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             sections(1).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {
                                                                  .Control = _cfg.Fields.ClientAssetModelSaveButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             'Pass it to the Panel
@@ -129,14 +129,14 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientBadgeLabelCancelButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             sections(1).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {
                                                                  .Control = _cfg.Fields.ClientBadgeLabelSaveButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             'Pass it to the Panel
@@ -183,7 +183,7 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientAssetType_SelectAllButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 160,
-                                                                                  .Padding = New Windows.Forms.Padding(0, 0, CInt(0), 6)
+                                                                                  .Padding = New Windows.Forms.Padding(0, 0, 0, 6)
                                                                  })
             ' A second row must be added here before ViewRows(1) can be used on the next
             ' statement.
@@ -195,7 +195,7 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientAssetType_DeselectAllButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 160,
-                                                                                  .Padding = New Windows.Forms.Padding(0, 0, CInt(0), 6)
+                                                                                  .Padding = New Windows.Forms.Padding(0, 0, 0, 6)
                                                                  })
 
             ' Added after column 0's rows are filled, so it becomes ViewColumns(1).
@@ -232,7 +232,7 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientAssetTypeGrid,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Percent,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 0, CInt(6))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 0, 6)
                                                                  })
 
             ' The button section is added last so that it is sections(2), below the grid.
@@ -254,14 +254,14 @@ Namespace Client.Details
                                                                  .Control = _cfg.Fields.ClientAssetTypeCancelButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             sections(2).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {
                                                                  .Control = _cfg.Fields.ClientAssetTypeSaveButton,
                                                                  .WidthSizeType = Windows.Forms.SizeType.Absolute,
                                                                  .Width = 100,
-                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, CInt(0))
+                                                                 .Padding = New Windows.Forms.Padding(0, 0, 10, 0)
                                                                  })
 
             Dim p As New Panel(sections, Nothing, Nothing)

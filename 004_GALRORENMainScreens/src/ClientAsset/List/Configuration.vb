@@ -131,7 +131,7 @@ Namespace ClientAsset.List
 
       Finally
         ' Either catch sets the abort flag, and the error is reported once from here.
-        If CBool(IsAbortAndClose) Then My.Forms.MainForm.ScreenCriticalError(Me)
+        If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
       End Try
     End Sub
 
@@ -171,13 +171,13 @@ Namespace ClientAsset.List
 
         ' The filter lists are reloaded on first show, when the binder is dirty, or when the
         ' cached filter data no longer matches the fields.
-        If CBool((Not IsInitialised) OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields)) Then
+        If (Not IsInitialised) OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields) Then
           _dataBinder.RefreshMainFilters()
         End If
 
         ' Content stays hidden while no filter is chosen. It also stays hidden on the first show
         ' unless the screen was opened with a spawn value.
-        If Not _dataBinder.Filters_IsValid() OrElse ((Not CBool(SpawnParameters.HasSpawnCallValue)) AndAlso (Not CBool(IsInitialised))) Then
+        If Not _dataBinder.Filters_IsValid() OrElse ((Not SpawnParameters.HasSpawnCallValue) AndAlso (Not IsInitialised)) Then
           IsContentShowing = False
           Fields.Tabs.SelectDefaultTab()
         Else
@@ -198,21 +198,21 @@ Namespace ClientAsset.List
 
         Select Case Fields.Tabs.SelectedTab
           Case "Grid"
-            If CBool(IsContentShowing) Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
+            If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
             ' An aborted grid load skips the rest of the refresh. The Finally block still reports
             ' the critical error.
-            If CBool(IsAbortAndClose) Then Return
+            If IsAbortAndClose Then Return
         End Select
 
         ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
         SelectInitialControl()
 
-        If CBool(APSV.IsRefreshMenuCount) Then
+        If APSV.IsRefreshMenuCount Then
           MainForm.RefreshMenuItems()
         End If
 
-        If CBool(IsContentShowing) AndAlso WFSV.IsAutoCollapseFilterPanel Then
+        If IsContentShowing AndAlso WFSV.IsAutoCollapseFilterPanel Then
           App.MainForm.CollapseFilterPanel(isContentShowing:=IsContentShowing)
         Else
           App.MainForm.ExpandFilterPanel(isContentShowing:=IsContentShowing)
@@ -228,7 +228,7 @@ Namespace ClientAsset.List
 
       Finally
         ' The critical error is reported only when IsNotValidation holds.
-        If CBool(IsAbortAndClose) AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
+        If IsAbortAndClose AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
       End Try
     End Sub
 
@@ -361,7 +361,7 @@ Namespace ClientAsset.List
 
           ' A failed load is raised as ScreenDataException, so the catch below aborts and closes
           ' the screen.
-          If Not CBool(Grid_DATA.CacheItem.Success) Then Throw New ScreenDataException(Grid_DATA.CacheItem, False, False)
+          If Not Grid_DATA.CacheItem.Success Then Throw New ScreenDataException(Grid_DATA.CacheItem, False, False)
 
           .Grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.Modify
 
@@ -435,7 +435,7 @@ Namespace ClientAsset.List
           _cfg.SetAbortAndClose(ex)
 
         Finally
-          If CBool(_cfg.IsAbortAndClose) Then My.Forms.MainForm.ScreenCriticalError(_cfg)
+          If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
       End With
     End Sub
@@ -447,18 +447,18 @@ Namespace ClientAsset.List
 
         ' Filter values are cleared only on first load. Later reloads refill the lists but keep
         ' the user's choices.
-        If Not CBool(_cfg.IsInitialised) Then
+        If Not _cfg.IsInitialised Then
           .AssetSerialNoFilterTextBox.Value = Nothing
           .ClientIDFilterComboBox.SelectedValue = Nothing
           .AssetTypeIDFilterComboBox.SelectedValue = Nothing
         End If
 
         FILTER_PANEL_DATA.ClientID_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(False, True, Nothing, Nothing)
-        If Not CBool(FILTER_PANEL_DATA.ClientID_CACHEITEM.Success) Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM, False, False)
+        If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM, False, False)
         .ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, DAL.Silos.Client_OwnerList.Fields.CLIENTID, DAL.Silos.Client_OwnerList.Fields.CLIENTNAME)
 
         FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get(Nothing, Nothing)
-        If Not CBool(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success) Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM, False, False)
+        If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM, False, False)
         .AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPEID, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
         Finally
@@ -466,7 +466,7 @@ Namespace ClientAsset.List
         End Try
 
         ' The filter button is enabled only when at least one filter is chosen.
-        If CBool(_cfg.DataBinder.Filters_IsValid()) Then
+        If _cfg.DataBinder.Filters_IsValid() Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Modify
         Else
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.AccessDenied

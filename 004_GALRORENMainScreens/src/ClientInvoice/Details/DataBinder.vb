@@ -346,7 +346,7 @@ Namespace ClientInvoice.Details
                     ' onward. Example: ID 42 with text "Save failed *locked" becomes
                     ' "ClientInvoiceID: 42", a new line, then "*locked".
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceSummaryLineGrid_Columns.ClientInvoiceID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceSummaryLineGrid_Columns.ClientInvoiceID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -476,7 +476,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceQueryGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceQueryGrid_Columns.ClientInvoiceQueryID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceQueryGrid_Columns.ClientInvoiceQueryID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -591,7 +591,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceDebitLineGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceDebitLineGrid_Columns.ClientInvoiceDebitLineID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceDebitLineGrid_Columns.ClientInvoiceDebitLineID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -705,7 +705,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceCreditLineGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceCreditLineGrid_Columns.ClientInvoiceCreditLineID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceCreditLineGrid_Columns.ClientInvoiceCreditLineID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -821,7 +821,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceFileGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceFileGrid_Columns.ClientInvoiceFileID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceFileGrid_Columns.ClientInvoiceFileID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -936,7 +936,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceEmailGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceEmailGrid_Columns.ClientInvoiceEmailID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceEmailGrid_Columns.ClientInvoiceEmailID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -1050,7 +1050,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceNominalBreakdownGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceNominalBreakdownGrid_Columns.ClientInvoiceNominalBreakdownID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceNominalBreakdownGrid_Columns.ClientInvoiceNominalBreakdownID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If
@@ -1164,7 +1164,7 @@ Namespace ClientInvoice.Details
                   Else
                     Dim errorMessage As String = faultyRow.Field(Of String)(Fields.ClientInvoiceJournalGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                     missingRowsErrorList.Add(
-                      $"{Fields.ClientInvoiceJournalGrid_Columns.ClientInvoiceJournalID.ColumnName}: {cpid}{vbNewLine}{CType(errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine, String)}"
+                      $"{Fields.ClientInvoiceJournalGrid_Columns.ClientInvoiceJournalID.ColumnName}: {cpid}{vbNewLine}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbNewLine}"
                     )
 
                   End If

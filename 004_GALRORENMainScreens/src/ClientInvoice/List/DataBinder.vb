@@ -343,7 +343,7 @@ Public Class DataBinder
 				Throw New Common.Structures.ScreenDataException(WeekCACHEITEM)
 			End If
 			If Not WeekCACHEITEM.IsEmpty Then
-				screenFields.SalesOrderIDFilterSelector.Value = CStr(WeekCACHEITEM.Data.Rows(0).Field(Of String)(Common.DAL.Silos.SalesOrder_Search.Fields.SALESORDERFULLNAME))
+				screenFields.SalesOrderIDFilterSelector.Value = WeekCACHEITEM.Data.Rows(0).Field(Of String)(Common.DAL.Silos.SalesOrder_Search.Fields.SALESORDERFULLNAME)
 			Else
 				screenFields.SalesOrderIDFilterSelector.Value = Nothing
 			End If

@@ -181,7 +181,7 @@ Namespace ClientInvoiceQuery.Details
 
 				If IsInitialised = False Then
 					' Runs only on the first Refresh, so the drop handling is set up once.
-					CType(_businessLogic, BusinessLogic).InitialiseDragDrop()
+					_businessLogic.InitialiseDragDrop()
 				End If
 
 				' Only the Main tab has grids and permissions to refresh.

@@ -309,7 +309,7 @@ Namespace ClientPrice.Details
 
         ' Focus moves to the first control of the content panel. This needs that panel to hold at
         ' least one control.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls.Item(0), Windows.Forms.Control), True)
+        _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls.Item(0), True)
 
     End Sub
 

@@ -279,7 +279,7 @@ Namespace ClientPrice.List
 		Friend Sub Grid_RowClick(sender As Object, column As GridColumn, row As GridRow)
 			With _cfg.Fields
 				'Check we're on the correct button column
-				If CBool(column.Equals(Fields.Grid_Columns.COLUMN_ERRORBUTTON)) AndAlso CBool(row.Value(Fields.Grid_Columns.COLUMN_ERRORFLAG)) Then
+				If column.Equals(Fields.Grid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(Fields.Grid_Columns.COLUMN_ERRORFLAG)) Then
 					If row.Value(Fields.Grid_Columns.COLUMN_ERRORTEXT) <> "" Then
 						MessageBoxHelper.ShowOK(row.Value(Fields.Grid_Columns.COLUMN_ERRORTEXT))
 
@@ -295,7 +295,7 @@ Namespace ClientPrice.List
 			With _cfg.Fields
 				' A double-click opens details only for rows with HasClientPrice. The edit button
 				' must be enabled, or readable while being neither a data action nor modal.
-				If (CBool(Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled OrElse (Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Readable AndAlso Not Fields.Grid_Columns.EditClientPriceButton.IsDataAction AndAlso Not Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.IsModal)) AndAlso CBool(row.Value(Fields.Grid_Columns.HasClientPrice))) Then
+				If ((Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled OrElse (Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Readable AndAlso Not Fields.Grid_Columns.EditClientPriceButton.IsDataAction AndAlso Not Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.IsModal)) AndAlso CBool(row.Value(Fields.Grid_Columns.HasClientPrice))) Then
 
 					Grid_ButtonClick(sender, Fields.Grid_Columns.EditClientPriceButton.Name, row)
 				End If
@@ -903,7 +903,7 @@ Namespace ClientPrice.List
 
 				' The permission is checked again here because Alt-S calls this handler directly
 				' with Nothing arguments.
-				If CBool(.GridSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled) Then
+				If .GridSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 					If save Then
 						If saveSuccess Then saveSuccess = _cfg.DataBinder.Grid_Save()
 						' Example: if three rows fail, the message begins "3 record(s) could not

@@ -100,7 +100,7 @@ Namespace ClientPriceReview.Editor
 			' so a refresh does not overwrite the user's choice.
 			If .ClientPriceReviewID Is Nothing AndAlso _cfg.IsInitialised = False Then .ClientIDComboBox.SelectedValue = _cfg.SpawnParameters.ClientID
 			If .ClientPriceReviewID IsNot Nothing Then .NextPriceReviewDueDateDatePicker.Value = SCREENDATA.CacheItem.GetSingleValue(Of DateTime?)(DB.ClientPriceReview.Fields.NEXTPRICEREVIEWDUEDATE)
-			If .ClientPriceReviewID IsNot Nothing Then .NotesTextBox.Value = CStr(SCREENDATA.CacheItem.GetSingleValue(Of String)(DB.ClientPriceReview.Fields.NOTES))
+			If .ClientPriceReviewID IsNot Nothing Then .NotesTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DB.ClientPriceReview.Fields.NOTES)
 		  SCREENDATA.PriceReviewCompletedByUIDComboBox_CACHEITEM = Helpers.APSV.DataLayer.DBUser_SimpleList.Get(True)
 		  If Not SCREENDATA.PriceReviewCompletedByUIDComboBox_CACHEITEM.Success Then
 			Throw New Structures.ScreenDataException(SCREENDATA.PriceReviewCompletedByUIDComboBox_CACHEITEM, False)

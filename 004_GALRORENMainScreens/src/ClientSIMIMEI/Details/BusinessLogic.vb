@@ -33,7 +33,7 @@ Namespace ClientSIMIMEI.Details
 #Region "Control Events"
 
 		Public Sub COMMITIMPORTBUTTON_Click(sender As Object, e As EventArgs)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Try
 				' The pre-navigation method can veto the action. A failed result or an exception
@@ -56,7 +56,7 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Public Sub CANCELIMPORTBUTTON_Click(sender As Object, e As EventArgs)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Try
 				_cfg.CustomMethodResult = _cfg.CustomMethods.CancelImportButton_PreNav(sender, e)
@@ -75,13 +75,13 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Public Sub DiscardInvalidRowsButton_Click(sender As Object, e As EventArgs)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			_cfg.BusinessLogic.ClientSIMIMEIImport_DeleteInvalid()
 		End Sub
 
 		Public Sub ExportClientSIMIMEI_InvalidImportButton_Click(sender As Object, e As EventArgs)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Try
 				Dim helper As RalnoRo.Reporting.Helpers.ReportHelper = New RalnoRo.Reporting.Helpers.ReportHelper(New Reports.ClientSIMIMEI_InvalidImport.Excel.Report(fields.ClientID))
@@ -100,7 +100,7 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Public Sub KeyDown(e As KeyEventArgs)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Try
 				Select Case True
@@ -143,7 +143,7 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Public Sub ClientSIMIMEI_InvalidImportGrid_ButtonClick(sender As Object, buttonName As String, row As WinForms.Controls.Grids.GridRow)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Select Case buttonName
 				Case fields.ClientSIMIMEI_InvalidImportGrid_Columns.EditClientSIMIMEIButton.ButtonName
@@ -162,7 +162,7 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Friend Sub ClientSIMIMEI_InvalidImportGrid_RowDoubleClick(sender As Object, row As WinForms.Controls.Grids.GridRow)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			' A double-click counts as pressing Edit when the button is editable. It also does
 			' when the button is read-only, not a data action and not modal, which allows
@@ -177,7 +177,7 @@ Namespace ClientSIMIMEI.Details
 #End Region
 
 		Protected Function GetState() As State
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			' The fourth value is the raw invalid-rows flag unless the valid-rows flag matches
 			' False, in which case it is True. For example, valid=True and invalid=True gives
@@ -197,7 +197,7 @@ Namespace ClientSIMIMEI.Details
 			'* STATE PresentationType="CONTROL" ScreenControl="ExportClientSIMIMEI_InvalidImportButton" HasNoClientSIMIMEIImport_InvalidImport="1" PermissionType="Hidden" *
 			'*!STACK *
 
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			Try
 				_currentState = GetState()
@@ -271,7 +271,7 @@ Namespace ClientSIMIMEI.Details
 
 
 		Friend Sub ApplyTabCount()
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 
 			' Counts are only read when a client is loaded. Without one, the captions show no
 			' numbers.
@@ -286,7 +286,7 @@ Namespace ClientSIMIMEI.Details
 		End Sub
 
 		Friend Function ClientSIMIMEIImport_DeleteInvalid() As Boolean
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			Dim message = String.Format("Are you sure you want to discard all invalid row(s)?{0}" & _
 																	"All discarded invalid rows will not be included in the final import. Alternatively you could cancel the import, correct the Excel file and try importing again.", vbNewLine & vbNewLine)
 

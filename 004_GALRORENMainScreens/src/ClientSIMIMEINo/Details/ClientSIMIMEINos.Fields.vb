@@ -299,7 +299,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(ClientIDFilterComboBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim clientLabel As New Label
-			DirectCast(clientLabel, Label).IsFilterLabel = True
+			clientLabel.IsFilterLabel = True
 			clientLabel.ForeColor = Color.White
 			clientLabel.Caption = "Client: *"
 			ClientIDFilterComboBox_Label = clientLabel
@@ -312,7 +312,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(DBSearchTextFilterTextBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim searchLabel As New Label
-			DirectCast(searchLabel, Label).IsFilterLabel = True
+			searchLabel.IsFilterLabel = True
 			searchLabel.ForeColor = Color.White
 			searchLabel.Caption = "Search:"
 			DBSearchTextFilterTextBox_Label = searchLabel
@@ -333,7 +333,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(UsedFromDateFilterDatePicker, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim usedFromLabel As New Label
-			DirectCast(usedFromLabel, Label).IsFilterLabel = True
+			usedFromLabel.IsFilterLabel = True
 			usedFromLabel.ForeColor = Color.White
 			usedFromLabel.Caption = "Used From Date:"
 			UsedFromDateFilterDatePicker_Label = usedFromLabel
@@ -351,7 +351,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(UsedToDateFilterDatePicker, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim usedToLabel As New Label
-			DirectCast(usedToLabel, Label).IsFilterLabel = True
+			usedToLabel.IsFilterLabel = True
 			usedToLabel.ForeColor = Color.White
 			usedToLabel.Caption = "Used To Date:"
 			UsedToDateFilterDatePicker_Label = usedToLabel
@@ -364,7 +364,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(IsUsedFilterCheckBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim isUsedLabel As New Label
-			DirectCast(isUsedLabel, Label).IsFilterLabel = True
+			isUsedLabel.IsFilterLabel = True
 			isUsedLabel.ForeColor = Color.White
 			isUsedLabel.Caption = "Used Only?:"
 			IsUsedFilterCheckBox_Label = isUsedLabel
@@ -377,7 +377,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(IsUnusedFilterCheckBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim isUnusedLabel As New Label
-			DirectCast(isUnusedLabel, Label).IsFilterLabel = True
+			isUnusedLabel.IsFilterLabel = True
 			isUnusedLabel.ForeColor = Color.White
 			isUnusedLabel.Caption = "Unused Only?:"
 			IsUnusedFilterCheckBox_Label = isUnusedLabel

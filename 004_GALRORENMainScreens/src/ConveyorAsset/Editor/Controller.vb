@@ -11,7 +11,7 @@ Namespace ConveyorAsset.Editor
 
             With config
                 ' Handles Form Closing 
-                AddHandler DirectCast(.Fields, Fields).MainCancelButton.Click, AddressOf .BusinessLogic.CancelButton_Click
+                AddHandler .Fields.MainCancelButton.Click, AddressOf .BusinessLogic.CancelButton_Click
 
             End With
 

@@ -262,7 +262,7 @@ Public Class BusinessLogic
 
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' Focus moves into the content panel so it doesn't stay inside the collapsed filter panel.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control))
+        _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0))
 
     End Sub
 

@@ -247,9 +247,8 @@ Namespace DBUser.List
             RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first control in the content panel. The panel must be a
             ' TableLayoutPanel with at least one control, or the cast or the index throws.
-            _cfg.SelectNextControl(DirectCast(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing),
-                                                         TableLayoutPanel).Controls(0),
-                                              Control),
+            _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing),
+                                              TableLayoutPanel).Controls(0),
                                    True)
         End Sub
 

@@ -313,8 +313,7 @@ Public Class DataBinder
             Else
                 ' The returned ID replaces the current one. Once the screen is initialised,
                 ' RefreshControls keeps this ID and reloads the saved row with it.
-                .DestructionCertificateID = CType(dRes.ReturnValue,
-                                                  Integer?)
+                .DestructionCertificateID = dRes.ReturnValue
 
                 IsDirty = False
             End If

@@ -205,7 +205,7 @@ Public Class DataBinder
       End If
 
       ' Set the list-of-values data
-      .LoadTypeIDComboBox.Initialize(SCREENDATA.LoadTypeIDComboBox_CACHEITEM.Data, CStr(Silos.LoadType.Fields.LOADTYPEID), CStr(Silos.LoadType.Fields.LOADTYPENAME))
+      .LoadTypeIDComboBox.Initialize(SCREENDATA.LoadTypeIDComboBox_CACHEITEM.Data, Silos.LoadType.Fields.LOADTYPEID, Silos.LoadType.Fields.LOADTYPENAME)
       If .DispatchLoadID IsNot Nothing Then .LoadTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.DispatchLoad.Fields.LOADTYPEID)
       If .DispatchLoadID IsNot Nothing Then .NotesTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.DispatchLoad.Fields.NOTES)
       If .DispatchLoadID IsNot Nothing Then .VehicleRegTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.DispatchLoad.Fields.VEHICLEREG)
@@ -226,7 +226,7 @@ Public Class DataBinder
         End If
 
         ' Set the list-of-values data
-        .HaulierIDComboBox.Initialize(SCREENDATA.HaulierIDComboBox_CACHEITEM.Data, CStr(Silos.Haulier_ByDispatchLoadTypeID.Fields.HAULIERID), CStr(Silos.Haulier_ByDispatchLoadTypeID.Fields.HAULIERNAME))
+        .HaulierIDComboBox.Initialize(SCREENDATA.HaulierIDComboBox_CACHEITEM.Data, Silos.Haulier_ByDispatchLoadTypeID.Fields.HAULIERID, Silos.Haulier_ByDispatchLoadTypeID.Fields.HAULIERNAME)
 
       Else
         'We will always update this in screen
@@ -818,7 +818,7 @@ Public Class DataBinder
         ' whatever they were before this call.
         WFSV.IsSuppressEvents = True
 
-        .StockLocation_DispatchPallet_DispatchToClientIDFilterComboBox.Initialize(TAB_STOCKLOCATION_DISPATCHPALLET_FILTER_DATA.DispatchToClientID_CACHEITEM.Data, CStr(Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTID), CStr(Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME))
+        .StockLocation_DispatchPallet_DispatchToClientIDFilterComboBox.Initialize(TAB_STOCKLOCATION_DISPATCHPALLET_FILTER_DATA.DispatchToClientID_CACHEITEM.Data, Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTID, Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME)
 
         ' Events are resumed before the initial 0 is assigned below, so that assignment raises the
         ' combo's events. The 0 is set only on the tab's first initialisation; later refreshes
@@ -868,7 +868,7 @@ Public Class DataBinder
 
         WFSV.IsSuppressEvents = True
 
-        .SalesOrderLine_AssetTypeIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.AssetTypeID_CACHEITEM.Data, CStr(Silos.AssetType_SimpleList.Fields.ASSETTYPEID), CStr(Silos.AssetType_SimpleList.Fields.ASSETTYPENAME))
+        .SalesOrderLine_AssetTypeIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.AssetTypeID_CACHEITEM.Data, Silos.AssetType_SimpleList.Fields.ASSETTYPEID, Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
         WFSV.IsSuppressEvents = False
 
@@ -882,7 +882,7 @@ Public Class DataBinder
 
         WFSV.IsSuppressEvents = True
 
-        .SalesOrderLine_DispatchToClientIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.DispatchToClientID_CACHEITEM.Data, CStr(Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTID), CStr(Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME))
+        .SalesOrderLine_DispatchToClientIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.DispatchToClientID_CACHEITEM.Data, Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTID, Silos.Client_DispatchToClientByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME)
 
         WFSV.IsSuppressEvents = False
 
@@ -901,7 +901,7 @@ Public Class DataBinder
 
           WFSV.IsSuppressEvents = True
 
-          .SalesOrderLine_AssetModelIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.AssetModelID_CACHEITEM.Data, CStr(Silos.AssetModel_SimpleList.Fields.ASSETMODELID), CStr(Silos.AssetModel_SimpleList.Fields.ASSETMODELNAME))
+          .SalesOrderLine_AssetModelIDFilterComboBox.Initialize(TAB_SALESORDERLINE_FILTER_DATA.AssetModelID_CACHEITEM.Data, Silos.AssetModel_SimpleList.Fields.ASSETMODELID, Silos.AssetModel_SimpleList.Fields.ASSETMODELNAME)
 
           WFSV.IsSuppressEvents = False
 
@@ -1078,7 +1078,7 @@ Public Class DataBinder
           ' Deletes run before inserts and updates, so a row that is both changed and deleted is
           ' only deleted. The key comes from the row, so a row added and marked deleted before it
           ' was ever saved passes Nothing here.
-          result = APSV.DataLayer.DispatchLoadOrder.Delete(deletedRow.Field(Of Integer?)(CStr(Silos.DispatchLoadOrder.Fields.DISPATCHLOADORDERID)))
+          result = APSV.DataLayer.DispatchLoadOrder.Delete(deletedRow.Field(Of Integer?)(Silos.DispatchLoadOrder.Fields.DISPATCHLOADORDERID))
 
           If Not result.Success Then
 
@@ -1112,7 +1112,7 @@ Public Class DataBinder
           ' The load key is read from each row, not from the screen's DispatchLoadID. Rows marked
           ' deleted were handled by the delete loop and are skipped here. Because the flags are
           ' nullable, a row whose HasChanged or IsDeleted is Nothing is not saved either.
-          result = APSV.DataLayer.DispatchLoadOrder.Save(changedRow.Field(Of Integer?)(CStr(Silos.DispatchLoadOrder.Fields.DISPATCHLOADID)), changedRow.Field(Of Integer?)(CStr(Silos.DispatchLoadOrder.Fields.DISPATCHLOADORDERID)), changedRow.Field(Of Integer?)(CStr(Silos.DispatchLoadOrder.Fields.DISPATCHORDERID)), changedRow.Field(Of Decimal?)(CStr(Silos.DispatchLoadOrder.Fields.TRANSPORTCOST)))
+          result = APSV.DataLayer.DispatchLoadOrder.Save(changedRow.Field(Of Integer?)(Silos.DispatchLoadOrder.Fields.DISPATCHLOADID), changedRow.Field(Of Integer?)(Silos.DispatchLoadOrder.Fields.DISPATCHLOADORDERID), changedRow.Field(Of Integer?)(Silos.DispatchLoadOrder.Fields.DISPATCHORDERID), changedRow.Field(Of Decimal?)(Silos.DispatchLoadOrder.Fields.TRANSPORTCOST))
 
           If Not result.Success Then
 

@@ -70,7 +70,7 @@ Namespace DispatchOrder.Details
                 ' The suggested file name ends in a timestamp to the second (yyyy-MM-dd-HH-mm-ss),
                 ' so attachments made within the same second get the same name. The client is
                 ' taken from the consignment client combo.
-                Dim screenResult As ScreenResult = CType(App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration), New GALROREN.Main.Screens.FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ConsignmentClientIDComboBox.SelectedValue, .FileName = $"Dispatch Oder {_cfg.Fields.DispatchOrderNoTextTextBox.Value} - {Common.Helpers.APSV.SysDateTime:yyyy-MM-dd-HH-mm-ss}", .FileSubTypeID = 6, .SourceFilePath = _cfg.Fields.SourceFilePath}), ScreenResult)
+                Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration), New GALROREN.Main.Screens.FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ConsignmentClientIDComboBox.SelectedValue, .FileName = $"Dispatch Oder {_cfg.Fields.DispatchOrderNoTextTextBox.Value} - {Common.Helpers.APSV.SysDateTime:yyyy-MM-dd-HH-mm-ss}", .FileSubTypeID = 6, .SourceFilePath = _cfg.Fields.SourceFilePath})
 
                 ' A cancelled editor skips the post-navigation hook, so the hook only sees fields
                 ' from a completed dialog.

@@ -573,8 +573,8 @@ Namespace DispatchOrder.List
                             Me._ClientPORefLockValue = CType(.ClientPORefFilterTextBox.Value, String)
                             Me._IsRepatriationLockValue = .IsRepatriationFilterCheckBox.IsChecked.Value
                             Me._HasNonZeroTransportCostDispatchLoadOrderLockValue = CType(.HasNonZeroTransportCostDispatchLoadOrderFilterCheckBox.IsChecked, Boolean)
-                            Me._OrderDateFromLockValue = CType(.OrderDateFromFilterDatePicker.Value, Date?)
-                            Me._OrderDateToLockValue = CType(.OrderDateToFilterDatePicker.Value, Date?)
+                            Me._OrderDateFromLockValue = .OrderDateFromFilterDatePicker.Value
+                            Me._OrderDateToLockValue = .OrderDateToFilterDatePicker.Value
 
                             '  Clear the other filters and lock them so the user cannot modify their values
                             '  while the super filter is active

@@ -66,7 +66,7 @@ Public Class DataBinder
             dt.Columns.Add(New DataColumn(Grid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
             dt.Columns.Add(New DataColumn(Grid_Columns.COLUMN_ERRORFLAG.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
             ' An empty default keeps the error text of downloaded rows from being null.
-            dt.Columns.Add(New DataColumn(Grid_Columns.COLUMN_ERRORTEXT.ColumnName, GetType(String)) With {.DefaultValue = CStr("")})
+            dt.Columns.Add(New DataColumn(Grid_Columns.COLUMN_ERRORTEXT.ColumnName, GetType(String)) With {.DefaultValue = ""})
 
             ' ADD BACK AFTER REFRESH ANY CHANGES ALREADY MADE
             If (f.Grid.ErrorData IsNot Nothing) Then
@@ -83,7 +83,7 @@ Public Class DataBinder
                         ' Downloaded rows with no DispatchOrderID never match, because a
                         ' comparison with Nothing is not True.
                         Dim result = From row2 As DataRow In dt.Rows
-                                     Let row1 As DataRow = CType(row2, DataRow)
+                                     Let row1 As DataRow = row2
                                      Where row1.Field(Of Integer?)(Grid_Columns.DispatchOrderID.ColumnName) = PK_DispatchOrderID
                                      Select row1
 

@@ -244,7 +244,7 @@ CType(.StockCageStockLocationNameFilterTextBox.Value, String)
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' This expects the content panel to contain at least one control, because focus moves to its
       ' first control.
-      _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), Control), True)
+      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
 
     End Sub
 

@@ -208,7 +208,7 @@ Public Class Configuration
         If currentIndex > limit Then
             Return Nothing
         Else
-            Dim nextControl As Control = Screen.GetNextControl(CType(currentControl, Control), isForward)
+            Dim nextControl As Control = Screen.GetNextControl(currentControl, isForward)
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
                 Return Me.GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
@@ -217,7 +217,7 @@ Public Class Configuration
         End If
     End Function
     Friend Sub SelectNextControl(currentControl As Control, isForward As Boolean)
-        Screen.SelectNextControl(CType(currentControl, Control), isForward, True, True, True)
+        Screen.SelectNextControl(currentControl, isForward, True, True, True)
     End Sub
     Friend Sub SelectFirstControl()
         ' Starting from the form itself selects its first tab-stop control.

@@ -42,7 +42,7 @@ Namespace InvoiceLineType.List
 									Dim errorText As String = errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
 									' Each unmatched row is listed as the ID column name and
 									' value, then its error text from the first '*' onward.
-									errorList.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.InvoiceLineTypeID.ColumnName, invoiceLineTypeID, vbNewLine, CStr(errorText.Substring(errorText.IndexOf("*"c)) & vbNewLine) & ""))
+									errorList.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.InvoiceLineTypeID.ColumnName, invoiceLineTypeID, vbNewLine, (errorText.Substring(errorText.IndexOf("*"c)) & vbNewLine) & ""))
 								Else
 									'We apply the errors to the existing row in the grid
 									gridData.Rows(gridData.Rows.IndexOf(validRows(0))).ItemArray = errorRow.ItemArray

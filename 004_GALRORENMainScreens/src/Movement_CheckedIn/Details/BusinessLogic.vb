@@ -196,7 +196,7 @@ Namespace Movement_CheckedIn.Details
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Moves focus to the first control in the content panel. The panel must hold at least
             ' one control, or Controls(0) throws.
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), Control), True)
+            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
         End Sub
 
 #End Region 'Collapse Filter Panel Button Click Event

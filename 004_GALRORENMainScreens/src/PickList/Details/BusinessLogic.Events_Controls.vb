@@ -475,7 +475,7 @@ Namespace PickList.Details
         ' A double-click opens the stock cage screen only when the row's IsStockCage is true and
         ' menu item 5 is Available. It also works when item 5 is DataActionOnly, if the item is
         ' neither a data action nor modal. Other location types ignore double-clicks.
-        If CBool(Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.CurrentPermissionType = PermissionType.Available OrElse (Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.CurrentPermissionType = PermissionType.DataActionOnly AndAlso Not Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).IsDataAction AndAlso Not Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.IsModal)) AndAlso CBool(row.Value(Fields.PickListItemGrid_Columns.IsStockCage)) Then
+        If (Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.CurrentPermissionType = PermissionType.Available OrElse (Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.CurrentPermissionType = PermissionType.DataActionOnly AndAlso Not Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).IsDataAction AndAlso Not Fields.PickListItemGrid_Columns.GridDropdownButton.DropDownButtonMenuItems(5).ControlPermissions.IsModal)) AndAlso CBool(row.Value(Fields.PickListItemGrid_Columns.IsStockCage)) Then
           PickListItemGrid_ButtonClick(sender, "PICKLISTITEMGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON", row)
         End If
       End With

@@ -237,13 +237,13 @@ Namespace PickListItem.Editor
 
       nextControl = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If nextControl IsNot Nothing AndAlso
-      Not CType(nextControl, Control).TabStop Then
-        Return Me.GetNextControl(currentControl:=CType(nextControl, Control),
+      Not nextControl.TabStop Then
+        Return Me.GetNextControl(currentControl:=nextControl,
                                  isForward:=isForward,
                                  currentIndex:=currentIndex,
                                  limit:=limit)
       Else
-        Return CType(nextControl, Control)
+        Return nextControl
       End If
     End Function
 

@@ -79,7 +79,7 @@ Public Class DataBinder
                         If errorKey.HasValue Then
 
                             Dim dataRows = From row As DataRow In data.Rows
-                                Let d = CType(row, DataRow)
+                                Let d = row
                                     Where d.Field(Of Nullable(Of Integer))(Fields.Grid_Columns.RepatAssetActionID.ColumnName) = errorKey.Value
                                     Select row
                             ' An ID absent from the fresh data cannot be shown on the grid, so it

@@ -200,19 +200,19 @@ Namespace SIMIMEI_Recovery.List
                 If Not .ConsignmentClientIDFilterComboBox.SelectedValue.HasValue Then Return False
 
                 If .RecoveryFromDateFilterDatePicker.Value IsNot Nothing Then
-                    If DirectCast(.RecoveryFromDateFilterDatePicker.Value, Date?) < .RecoveryFromDateFilterDatePicker.MinValue Then Return False
+                    If .RecoveryFromDateFilterDatePicker.Value < .RecoveryFromDateFilterDatePicker.MinValue Then Return False
                 End If
 
                 If .RecoveryFromDateFilterDatePicker.Value IsNot Nothing Then
-                    If DirectCast(.RecoveryFromDateFilterDatePicker.Value, Date?) > .RecoveryFromDateFilterDatePicker.MaxValue Then Return False
+                    If .RecoveryFromDateFilterDatePicker.Value > .RecoveryFromDateFilterDatePicker.MaxValue Then Return False
                 End If
 
                 If .RecoveryToDateFilterDatePicker.Value IsNot Nothing Then
-                    If DirectCast(.RecoveryToDateFilterDatePicker.Value, Date?) < .RecoveryToDateFilterDatePicker.MinValue Then Return False
+                    If .RecoveryToDateFilterDatePicker.Value < .RecoveryToDateFilterDatePicker.MinValue Then Return False
                 End If
 
                 If .RecoveryToDateFilterDatePicker.Value IsNot Nothing Then
-                    If DirectCast(.RecoveryToDateFilterDatePicker.Value, Date?) > .RecoveryToDateFilterDatePicker.MaxValue Then Return False
+                    If .RecoveryToDateFilterDatePicker.Value > .RecoveryToDateFilterDatePicker.MaxValue Then Return False
                 End If
 
             End With

@@ -214,7 +214,7 @@ Namespace SalesOrderLine_Destruction.List
 
 		Friend Sub Grid_RowDoubleClick(ByVal sender As System.Object, ByVal row As Global.RalnoRo.WinForms.Controls.Grids.GridRow)
 
-			With CType(_cfg.Fields, Global.GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields)
+			With _cfg.Fields
 
 				' A double-click runs the first dropdown item, opening the asset, only when that
 				' item is Visible. It also runs when the item is Enabled and is neither a data
@@ -384,7 +384,7 @@ Namespace SalesOrderLine_Destruction.List
 
 		Friend Function UndoDestruction(row As Global.RalnoRo.WinForms.Controls.Grids.GridRow) As Boolean
 
-			With CType(_cfg.Fields, Global.GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields)
+			With _cfg.Fields
 
 				Dim success As Boolean = True
 

@@ -469,7 +469,7 @@ Public Class BusinessLogic
                 ' If AssetType and ConsignmentClient, populate ServiceContract
                 If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing And .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
 
-                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = CType(APSV.DataLayer.ServiceContract_SimpleList, Common.DAL.Silos.ServiceContract_SimpleList.API).Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .ConsignmentClientIDFilterComboBox.SelectedValue, False, False, False, False)
+                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .ConsignmentClientIDFilterComboBox.SelectedValue, False, False, False, False)
 
                     ' A failed lookup throws ScreenDataException, which the catch below turns into
                     ' abort-and-close. No partial list is ever bound.
@@ -656,7 +656,7 @@ Public Class BusinessLogic
                 ' If AssetType and ConsignmentClient, populate ServiceContract
                 If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing And .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
 
-                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = CType(APSV.DataLayer.ServiceContract_SimpleList, Common.DAL.Silos.ServiceContract_SimpleList.API).Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .ConsignmentClientIDFilterComboBox.SelectedValue, False, False, False, False)
+                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .ConsignmentClientIDFilterComboBox.SelectedValue, False, False, False, False)
                     If Not FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Success Then
                         Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM, False, False)
                     End If

@@ -42,12 +42,12 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
 		Public Sub KeyDown(e As KeyEventArgs)
 			With _cfg
 				Try
-					If (e.KeyCode = CType(Keys.F7, Keys)) Then
+					If (e.KeyCode = Keys.F7) Then
 						.SelectNextControl(.Screen.ActiveControl, True)
-					ElseIf (e.KeyCode = CType(Keys.F8, Keys)) Then
+					ElseIf (e.KeyCode = Keys.F8) Then
 						' Shift+Enter...
 						.SelectNextControl(.Screen.ActiveControl, True)
-					ElseIf (e.KeyCode = CType(Keys.F12, Keys)) Then
+					ElseIf (e.KeyCode = Keys.F12) Then
 						.Fields.MainSaveButton.Highlight()
 					ElseIf (e.Alt And e.KeyCode = Keys.S) Then
 						' The shortcut acts only while the button is Writable, so Alt+S cannot
@@ -59,7 +59,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
 							_cfg.Fields.MainSaveButton.Select()
 							_cfg.BusinessLogic.MainSaveButton_Click(Nothing, Nothing)
 						End If
-					ElseIf (e.KeyCode = CType(Keys.F11, Keys)) Then
+					ElseIf (e.KeyCode = Keys.F11) Then
 						.Fields.MainCancelButton.Highlight()
 					ElseIf (e.Alt And e.KeyCode = Keys.C) Then
 						If (_cfg.Fields.MainCancelButton.ControlPermissions.CurrentPermissionType() = RalnoRo.WinForms.Security.PermissionType.Writable) Then

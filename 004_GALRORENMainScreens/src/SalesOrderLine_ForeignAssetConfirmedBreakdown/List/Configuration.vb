@@ -289,7 +289,7 @@ LastLines:
         ''' </summary>
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
             With Fields
-                Dim contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = CType(RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), RalnoRo.WinForms.Layout.Panels.LayoutPanel)
+                Dim contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
                 If contentPanel IsNot Nothing Then
                     contentPanel.Visible = isVisible

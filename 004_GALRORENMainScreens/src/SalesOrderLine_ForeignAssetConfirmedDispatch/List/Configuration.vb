@@ -179,7 +179,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
         End Sub
 
         Public Overrides Function GetScreenView() As LayoutPanel
-            Return CType(_view.CreateScreen, LayoutPanel)
+            Return _view.CreateScreen
         End Function
 
         Public Overrides Sub KeyDown(ByVal key As KeyEventArgs)

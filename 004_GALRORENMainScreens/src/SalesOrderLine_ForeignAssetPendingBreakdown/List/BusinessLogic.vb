@@ -195,7 +195,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 		Public Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
 			App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 			' After collapsing, focus moves to the first control in the content panel.
-			_cfg.SelectNextControl(CType(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), Control), True)
+			_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 		End Sub
 
 		Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

@@ -53,7 +53,7 @@ Public Class DataBinder
 					For Each errorRow As DataRow In .Grid.ErrorData.Rows
 						' A row with no SalesOrderLineID has no stored counterpart, so it is put
 						' back at the top of the grid.
-						Dim SalesOrderLineID As Integer? = CType(errorRow, DataRow).Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName)
+						Dim SalesOrderLineID As Integer? = errorRow.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName)
 						If SalesOrderLineID Is Nothing Then
 							Dim ip = newTable.NewRow
 							ip.ItemArray = errorRow.ItemArray

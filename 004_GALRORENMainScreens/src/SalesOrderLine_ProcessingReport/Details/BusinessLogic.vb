@@ -285,7 +285,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' Focus moves into the content panel after collapsing. This expects the panel to have at
       ' least one child control, because Controls(0) on an empty collection throws.
-      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
+      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -201,7 +201,7 @@ Namespace SalesOrderLine_Quarantine.List
         'shrink the container to 0 and remove the expanded columns from the CONTENT area to expose it
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         'set focus anywhere within this screen so that the ShortcutKey function works
-        _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
+        _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -260,7 +260,7 @@ Namespace SalesOrderLine_Quarantine.List
                 MessageBoxHelper.ShowOK(ret.UserErrorMessage())
             End If
             _cfg.Refresh()
-            Return DirectCast(success, Boolean)
+            Return success
         End With
 
     End Function

@@ -189,7 +189,7 @@ Namespace SalesOrderLine_Quarantine.List
         End Sub
 
         Public Overrides Function GetScreenView() As LayoutPanel
-            Return CType(_view.CreateScreen, LayoutPanel)
+            Return _view.CreateScreen
         End Function
 
         Public Overrides Sub KeyDown(ByVal key As KeyEventArgs)

@@ -97,7 +97,7 @@ Public Class DataBinder
 
               ' Error rows are matched to fetched rows by SalesOrderLineID. A fetched row with a
               ' null ID never matches, since the comparison gives Nothing rather than True.
-              Dim grid_rows = (From row As DataRow In CType(data.Rows, DataRowCollection) Select row).Where(Function(row) row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = row_error_id).Select(Function(row) row)
+              Dim grid_rows = (From row As DataRow In data.Rows Select row).Where(Function(row) row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = row_error_id).Select(Function(row) row)
 
               ' No fetched row has this ID any more, so the error cannot be shown and is listed
               ' for the user instead.

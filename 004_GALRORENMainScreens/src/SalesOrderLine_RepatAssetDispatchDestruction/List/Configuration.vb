@@ -213,7 +213,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
 
                 ' Invalid filters always hide the content and return to the default tab, whatever
                 ' IsFilterButtonClicked holds.
-                If Not CType(_dataBinder.Filters_IsValid(), Boolean) Then
+                If Not _dataBinder.Filters_IsValid() Then
                     IsContentShowing = False
                     Fields.Tabs.SelectDefaultTab(False)
                 Else

@@ -218,7 +218,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 SelectInitialControl()
 
                 If (APSV.IsRefreshMenuCount) Then
-                    CType(My.Forms.MainForm, GALROREN.Main.Screens.MainForm).RefreshMenuItems()
+                    My.Forms.MainForm.RefreshMenuItems()
                 End If
 
                 ' AutoCollapse Filter Panel.

@@ -371,8 +371,8 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
         ' A message appears only for a click on the error button of a flagged row. A blank error
         ' text gets a fixed fallback.
-        If CBool(CObj(column).Equals(Grid_Columns.COLUMN_ERRORBUTTON) AndAlso
-                 CBool(row.Value(Grid_Columns.COLUMN_ERRORFLAG))) Then
+        If CObj(column).Equals(Grid_Columns.COLUMN_ERRORBUTTON) AndAlso
+           CBool(row.Value(Grid_Columns.COLUMN_ERRORFLAG)) Then
 
           If (row.Value(Grid_Columns.COLUMN_ERRORTEXT) <> "") Then
             MessageBoxHelper.ShowOK(CStr(row.Value(Grid_Columns.COLUMN_ERRORTEXT)))

@@ -134,7 +134,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 							Dim groupedDetailPrimaryKeyFieldItem As Integer? = operationsRow.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName)
 							If groupedDetailPrimaryKeyFieldItem.HasValue Then
 								Dim matchingRows = From row As DataRow In gridDataTable.Rows
-												  Where CType(row, DataRow).Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = groupedDetailPrimaryKeyFieldItem
+												  Where row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = groupedDetailPrimaryKeyFieldItem
 												  Select row
 								If (matchingRows.Any()) Then
 									gridDataTable.Rows(gridDataTable.Rows.IndexOf(matchingRows(0))).ItemArray = operationsRow.ItemArray

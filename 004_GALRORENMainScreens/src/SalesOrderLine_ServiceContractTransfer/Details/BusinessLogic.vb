@@ -306,7 +306,7 @@ Public Class BusinessLogic
 
       ' non-mandatory 
       ' it clears all the spawn parameter(s) we initially passed into this screen
-      DirectCast(_cfg, Configuration).SpawnParameters = New Screens.SalesOrderLine_ServiceContractTransfer.Details.SpawnParameters()
+      _cfg.SpawnParameters = New Screens.SalesOrderLine_ServiceContractTransfer.Details.SpawnParameters()
 
       ' not our main filter(s)
       .ConsignmentClientIDFilterComboBox.SelectedValue = _cfg.Fields.ConsignmentClientID ' Resets the Filter Combobox values
@@ -326,7 +326,7 @@ Public Class BusinessLogic
       ' It also clears all our cached parameters
       .IsNotPendingTransferFilterCheckBox.IsChecked = False
       ' With the flag cleared, Refresh does not reload the grid from the previous filter.
-      DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
+      _cfg.IsFilterButtonClicked = False
       _cfg.Refresh()
     End With
   End Sub
@@ -409,8 +409,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -458,8 +458,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -497,8 +497,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -572,8 +572,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -611,8 +611,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -650,8 +650,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -689,8 +689,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -728,8 +728,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -767,8 +767,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -806,8 +806,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -845,8 +845,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()
@@ -885,8 +885,8 @@ Public Class BusinessLogic
         Grid_DATA.CacheItem = Nothing
         ' If we are initialised - then we clear the cached parameter and reset our variables. This means the business logic will not attempt to pull the data from the cache, it will try and re-requery
         If _cfg.IsInitialised Then
-          DirectCast(_cfg, Configuration).IsFilterButtonClicked = False
-          DirectCast(_cfg, Configuration).SetContentPanelVisibility(False)
+          _cfg.IsFilterButtonClicked = False
+          _cfg.SetContentPanelVisibility(False)
         End If
 
         RefreshState()

@@ -162,7 +162,7 @@ Namespace SalesOrderLine_ServiceContractTransfer.Details
 									If pk IsNot Nothing Then
 										' Look up this error row's line among the freshly loaded
 										' rows, matching on SalesOrderLineID.
-										Dim matchingRows = From row In dt.Rows Let drow = CType(row, DataRow) Where CType(drow.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName), Integer?) = pk Select row
+										Dim matchingRows = From row In dt.Rows Let drow = CType(row, DataRow) Where drow.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = pk Select row
 										If Not matchingRows.Any() Then
 											Dim errorText = errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
 											' Only the part of the error text from the first "*"
@@ -502,7 +502,7 @@ Namespace SalesOrderLine_ServiceContractTransfer.Details
 						Dim pr As ProcResult
 						' Uses the row's own SalesOrderID (the transfer order the list was read for) and
 						' SalesOrderLineID.
-						pr = APSV.DataLayer.SalesOrderTransferLine_Add.Execute(CType(changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderID), Integer?), CType(changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderLineID), Integer?))
+						pr = APSV.DataLayer.SalesOrderTransferLine_Add.Execute(changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderID), changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderLineID))
 						If Not pr.Success Then
 							' Validation failures are only shown on the row. Other failures are
 							' also logged.

@@ -22,10 +22,10 @@ Public Class SpawnParameters
 
     Public Property ConsignmentClientID As Integer?
         Get
-            Return CType(Me._ConsignmentClientID, Integer?)
+            Return Me._ConsignmentClientID
         End Get
         Set(ByVal Value As Integer?)
-            Me._ConsignmentClientID = CType(Value, Integer?)
+            Me._ConsignmentClientID = Value
 
             If Value.HasValue Then
                 HasSpawnCallValue = True
@@ -41,10 +41,10 @@ Public Class SpawnParameters
 
     Public Property DispatchOrderID As Integer?
         Get
-            Return CType(Me._DispatchOrderID, Integer?)
+            Return Me._DispatchOrderID
         End Get
         Set(ByVal Value As Integer?)
-            Me._DispatchOrderID = CType(Value, Integer?)
+            Me._DispatchOrderID = Value
 
             ' DispatchOrderID marks a spawn call but not a visible filter value.
             If Value.HasValue Then

@@ -318,7 +318,7 @@ Public Class BusinessLogic
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' After collapsing, focus moves to the first control of the content panel so the keyboard
         ' stays inside the screen.
-        _cfg.SelectNextControl(CType(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), Control), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 
     End Sub
 

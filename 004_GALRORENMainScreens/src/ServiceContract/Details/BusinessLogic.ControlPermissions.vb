@@ -14,7 +14,7 @@ Namespace ServiceContract.Details
 		''' </summary>
 		Public Sub IsSIMRecoveryAtDestructionCheckBox_ToggleStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 			Try
-				Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+				Dim fields As Fields = _cfg.Fields
 				' This must come before the refresh call. Otherwise the refresh would still see
 				' the old clean state and skip the lock.
 				_cfg.DataBinder.IsDirty = True
@@ -37,7 +37,7 @@ Namespace ServiceContract.Details
 		''' </summary>
 		Public Sub IsUseCase4CheckBox_ToggleStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 			Try
-				Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+				Dim fields As Fields = _cfg.Fields
 				_cfg.DataBinder.IsDirty = True
 				ServiceContract_CheckIn_RefreshControlPermissions(UserInteractionType.Click)
 			Catch ex As Structures.ScreenDataException
@@ -56,7 +56,7 @@ Namespace ServiceContract.Details
 		''' </summary>
 		Public Sub FileListBox_DragDrop(ByVal sender As Object, ByVal e As System.EventArgs)
 			Try
-				Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+				Dim fields As Fields = _cfg.Fields
 				_cfg.DataBinder.IsDirty = True
 				ServiceContractFile_RefreshControlPermissions(UserInteractionType.Click)
 			Catch ex As Structures.ScreenDataException
@@ -84,7 +84,7 @@ Namespace ServiceContract.Details
 		Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' set default return variables
@@ -161,7 +161,7 @@ Namespace ServiceContract.Details
 		Public Sub ServiceContract_CheckIn_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' set default return variables
@@ -220,7 +220,7 @@ Namespace ServiceContract.Details
 		Public Sub ServiceContractModel_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' is grid dirty
@@ -286,7 +286,7 @@ Namespace ServiceContract.Details
 		Public Sub ModelGroup_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' is grid dirty
@@ -353,7 +353,7 @@ Namespace ServiceContract.Details
 		Public Sub ModelGroupItem_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' is grid dirty
@@ -421,7 +421,7 @@ Namespace ServiceContract.Details
 		Public Sub ServiceItem_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' is grid dirty
@@ -501,7 +501,7 @@ Namespace ServiceContract.Details
 		Public Sub ServiceContractFile_RefreshControlPermissions(ByVal userInteractionType As UserInteractionType, Optional ByVal gridName As String = Nothing)
 			Static lastIsDirty As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			' get variables to get around immutable input parameters
 			Dim isDirty As Boolean = _cfg.DataBinder.IsDirty
 			' is grid dirty
@@ -582,7 +582,7 @@ Namespace ServiceContract.Details
 		''' excludes nothing, so the calling tab gets the same permission as the rest.
 		''' </summary>
 		Friend Sub SetScreenTabModalPermissionType(ByVal excludeScreenTab As String, ByVal permissionType As PermissionType)
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			If excludeScreenTab <> "Main" Then fields.MainTab.ControlPermissions.ModalPermissionType = permissionType
 			If excludeScreenTab <> "ServiceContract_CheckIn" Then fields.ServiceContract_CheckInTab.ControlPermissions.ModalPermissionType = permissionType
 			If excludeScreenTab <> "ServiceContractModel" Then fields.ServiceContractModelTab.ControlPermissions.ModalPermissionType = permissionType
@@ -600,7 +600,7 @@ Namespace ServiceContract.Details
 		''' </summary>
 		Public Function Main_IsValid() As Boolean
 			' set reference to includes once, but only use if needed
-			Dim fields As Fields = DirectCast(_cfg.Fields, Fields)
+			Dim fields As Fields = _cfg.Fields
 			If fields.AssetTypeID.HasValue = False Then Return False
 			If fields.ClientID.HasValue = False Then Return False
 			If fields.ServiceTypeID.HasValue = False Then Return False

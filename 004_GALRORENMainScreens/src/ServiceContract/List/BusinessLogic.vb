@@ -126,7 +126,7 @@ Namespace ServiceContract.List
             Finally
                 ' Any caught exception sets IsAbortAndClose, and the screen is then reported as a
                 ' critical error.
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub RefreshGrids_GridTab(sender As System.Object, e As System.EventArgs)
@@ -261,7 +261,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "ClientIDFilterComboBox_SelectedValueChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub ServiceTypeIDFilterComboBox_SelectedValueChanged(sender As System.Object, e As System.EventArgs)
@@ -286,7 +286,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "ServiceTypeIDFilterComboBox_SelectedValueChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub AssetTypeIDFilterComboBox_SelectedValueChanged(sender As System.Object, e As System.EventArgs)
@@ -311,7 +311,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "AssetTypeIDFilterComboBox_SelectedValueChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub IsDefaultFilterCheckBox_ToggleStateChanged(sender As System.Object, e As System.EventArgs)
@@ -336,7 +336,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "IsDefaultFilterCheckBox_ToggleStateChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub IsActiveFilterCheckBox_ToggleStateChanged(sender As System.Object, e As System.EventArgs)
@@ -361,7 +361,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "IsActiveFilterCheckBox_ToggleStateChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
         Public Sub DBSearchTextFilterTextBox_TextChanged(sender As System.Object, e As System.EventArgs)
@@ -386,7 +386,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "DBSearchTextFilterTextBox_TextChanged")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
 
@@ -426,7 +426,7 @@ Namespace ServiceContract.List
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "BusinessLogic.vb", "RefreshState")
             Finally
-                If _cfg.IsAbortAndClose Then CType(MainForm, Screens.MainForm).ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
         End Sub
     End Class

@@ -115,7 +115,7 @@ Public Class DataBinder
 
 			If .ServiceItemID IsNot Nothing Then .ServiceItemFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.ServiceItem.Fields.SERVICEITEMFULLNAME, True)
 
-			If .ServiceItemID IsNot Nothing Then .HasSoftwareCodeCheckBox.IsChecked = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.HASSOFTWARECODE, True))
+			If .ServiceItemID IsNot Nothing Then .HasSoftwareCodeCheckBox.IsChecked = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.HASSOFTWARECODE, True)
 
 			If .ServiceItemID Is Nothing AndAlso Not _cfg.IsInitialised Then
 
@@ -123,7 +123,7 @@ Public Class DataBinder
 
 			End If
 
-			If .ServiceItemID IsNot Nothing Then .IsActiveCheckBox.IsChecked = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISACTIVE, True))
+			If .ServiceItemID IsNot Nothing Then .IsActiveCheckBox.IsChecked = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISACTIVE, True)
 
 			If .ServiceItemID Is Nothing AndAlso Not _cfg.IsInitialised Then
 
@@ -132,7 +132,7 @@ Public Class DataBinder
 
 			End If
 
-			If .ServiceItemID IsNot Nothing Then .IsAutoDestructionApprovedOnCriticalFailCheckBox.IsChecked = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISAUTODESTRUCTIONAPPROVEDONCRITICALFAIL, True))
+			If .ServiceItemID IsNot Nothing Then .IsAutoDestructionApprovedOnCriticalFailCheckBox.IsChecked = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISAUTODESTRUCTIONAPPROVEDONCRITICALFAIL, True)
 
 			If .ServiceItemID Is Nothing AndAlso Not _cfg.IsInitialised Then
 
@@ -140,7 +140,7 @@ Public Class DataBinder
 
 			End If
 
-			If .ServiceItemID IsNot Nothing Then .IsTestResultDiffCheckBox.IsChecked = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISTESTRESULTDIFF, True))
+			If .ServiceItemID IsNot Nothing Then .IsTestResultDiffCheckBox.IsChecked = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.ISTESTRESULTDIFF, True)
 
 			If .ServiceItemID Is Nothing AndAlso Not _cfg.IsInitialised Then
 
@@ -161,17 +161,17 @@ Public Class DataBinder
 			.ServiceItemTypeIDComboBox.Initialize(SCREENDATA.ServiceItemTypeIDComboBox_CACHEITEM.Data, Silos.ServiceItemType.Fields.SERVICEITEMTYPEID, Silos.ServiceItemType.Fields.SERVICEITEMTYPENAME)
 			If .ServiceItemID IsNot Nothing Then .ServiceItemTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.ServiceItem.Fields.SERVICEITEMTYPEID, True)
 
-			If .ServiceItemID IsNot Nothing Then .CanHaveSoftwareCode = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.CANHAVESOFTWARECODE, True))
+			If .ServiceItemID IsNot Nothing Then .CanHaveSoftwareCode = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.CANHAVESOFTWARECODE, True)
 			' For a new item these capability flags follow the selected type. For an existing item
 			' they come from the stored row.
-			If .ServiceItemID Is Nothing AndAlso .ServiceItemTypeIDComboBox.SelectedValue IsNot Nothing Then .CanHaveSoftwareCode = CBool(APSV.DataLayer.ServiceItemType.Get(.ServiceItemTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(Silos.ServiceItemType.Fields.CANHAVESOFTWARECODE, True))
+			If .ServiceItemID Is Nothing AndAlso .ServiceItemTypeIDComboBox.SelectedValue IsNot Nothing Then .CanHaveSoftwareCode = APSV.DataLayer.ServiceItemType.Get(.ServiceItemTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(Silos.ServiceItemType.Fields.CANHAVESOFTWARECODE, True)
 
-			If .ServiceItemID IsNot Nothing Then .CanHaveTestResultDiff = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.CANHAVETESTRESULTDIFF, True))
-			If .ServiceItemID Is Nothing AndAlso .ServiceItemTypeIDComboBox.SelectedValue IsNot Nothing Then .CanHaveTestResultDiff = CBool(APSV.DataLayer.ServiceItemType.Get(.ServiceItemTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(Silos.ServiceItemType.Fields.CANHAVETESTRESULTDIFF, True))
+			If .ServiceItemID IsNot Nothing Then .CanHaveTestResultDiff = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.CANHAVETESTRESULTDIFF, True)
+			If .ServiceItemID Is Nothing AndAlso .ServiceItemTypeIDComboBox.SelectedValue IsNot Nothing Then .CanHaveTestResultDiff = APSV.DataLayer.ServiceItemType.Get(.ServiceItemTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(Silos.ServiceItemType.Fields.CANHAVETESTRESULTDIFF, True)
 
-			If .ServiceItemID IsNot Nothing Then .HasProcessedAssetServiceItem = CBool(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.HASPROCESSEDASSETSERVICEITEM, True))
+			If .ServiceItemID IsNot Nothing Then .HasProcessedAssetServiceItem = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItem.Fields.HASPROCESSEDASSETSERVICEITEM, True)
 			' A new item inherits this flag from its contract.
-			If .ServiceItemID Is Nothing AndAlso .ServiceContractID IsNot Nothing Then .HasProcessedAssetServiceItem = CBool(APSV.DataLayer.ServiceContract.Get(.ServiceContractID).GetSingleValue(Of Boolean)(Silos.ServiceContract.Fields.HASPROCESSEDASSETSERVICEITEM, True))
+			If .ServiceItemID Is Nothing AndAlso .ServiceContractID IsNot Nothing Then .HasProcessedAssetServiceItem = APSV.DataLayer.ServiceContract.Get(.ServiceContractID).GetSingleValue(Of Boolean)(Silos.ServiceContract.Fields.HASPROCESSEDASSETSERVICEITEM, True)
 
 			' Invoice line types are listed per item type, so the list stays hidden until a type
 			' is chosen.

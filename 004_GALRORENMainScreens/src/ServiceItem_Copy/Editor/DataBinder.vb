@@ -180,7 +180,7 @@ Namespace ServiceItem_Copy.Editor
                 Dim procResult As GALROREN.Common.DAL.Framework.ProcResult
 
                 procResult = APSV.DataLayer.ServiceItem_Copy.Execute(
-                    DirectCast(.ServiceContractID, Int32?),
+                    .ServiceContractID,
                     .FromServiceContractIDComboBox.SelectedValue
                 )
 

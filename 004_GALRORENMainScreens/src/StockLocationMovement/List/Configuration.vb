@@ -362,7 +362,7 @@ Namespace StockLocationMovement.List
     Friend Sub SelectFirstFilter()
       ' The search starts from the collapse button, so the first tab stop after it in the expanded
       ' filter panel gets focus, wrapping if needed.
-      DirectCast(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing), RalnoRo.WinForms.Layout.Panels.LayoutPanel).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+      ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>

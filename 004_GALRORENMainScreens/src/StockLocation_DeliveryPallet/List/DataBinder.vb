@@ -112,7 +112,7 @@ Namespace StockLocation_DeliveryPallet.List
                                 '' If the Id of the Error Row is empty then it is a Not a row error but a grid error, and should be thrown up on the screen in totals
                             Else
                                 'assume we dont find a row
-                                Dim matchRow = From newRow In data.Rows Let existingRow = DirectCast(newRow, DataRow) Let existingId = DirectCast(existingRow.Field(Of Integer?)(Fields.Grid_Columns.StockLocationID.ColumnName), Integer?) Where existingId.HasValue AndAlso existingId.Value.Equals(Id) AndAlso existingRow IsNot Nothing Select existingRow
+                                Dim matchRow = From newRow In data.Rows Let existingRow = DirectCast(newRow, DataRow) Let existingId = existingRow.Field(Of Integer?)(Fields.Grid_Columns.StockLocationID.ColumnName) Where existingId.HasValue AndAlso existingId.Value.Equals(Id) AndAlso existingRow IsNot Nothing Select existingRow
                                 '' if row does not exist, then lets add the Error message to the list and handle after inserting or updating the valid rows
                                 If Not matchRow.Any Then
                                     Dim str = row.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)

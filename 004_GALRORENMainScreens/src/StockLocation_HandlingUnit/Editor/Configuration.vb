@@ -161,7 +161,7 @@ Namespace StockLocation_HandlingUnit.Editor
         Finally
           ' Runs on every path, so a critical error is reported whenever either catch flagged an
           ' abort.
-          If IsAbortAndClose Then CType(My.Forms.MainForm, MainForm).ScreenCriticalError(Me)
+          If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
         End Try
 
       End If
@@ -227,7 +227,7 @@ Namespace StockLocation_HandlingUnit.Editor
 
         ' refresh menu count
         If APSV.IsRefreshMenuCount Then
-          CType(My.Forms.MainForm, MainForm).RefreshMenuItems()
+          My.Forms.MainForm.RefreshMenuItems()
         End If
 
       Catch ex As GALROREN.Common.Structures.ScreenDataException
@@ -236,7 +236,7 @@ Namespace StockLocation_HandlingUnit.Editor
         SetAbortAndClose(ex)
       Finally
         ' Unlike Initialise, an abort is reported here only when IsNotValidation is also true.
-        If IsAbortAndClose AndAlso IsNotValidation Then CType(My.Forms.MainForm, MainForm).ScreenCriticalError(Me)
+        If IsAbortAndClose AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
       End Try
 
     End Sub

@@ -72,7 +72,7 @@ Public Class DataBinder
 				End If
 
 				If .StockLocationID Is Nothing AndAlso .StockLocationNameTextBox.Value IsNot Nothing Then
-					_cfg.CustomMethodResult = _cfg.CustomMethods.StockLocationNameTextBox_Validated(CType(.StockLocationNameTextBox, RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox), Nothing)
+					_cfg.CustomMethodResult = _cfg.CustomMethods.StockLocationNameTextBox_Validated(.StockLocationNameTextBox, Nothing)
 					If _cfg.CustomMethodResult.HasMessage Then Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
 				End If
 

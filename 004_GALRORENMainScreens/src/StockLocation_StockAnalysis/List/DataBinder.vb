@@ -46,7 +46,7 @@ Public Class DataBinder
                         If pCalcStockLocationStockAnalysisID IsNot Nothing Then
                             ' Does the row still exist on the grid?
                             Dim SelectFrom As IEnumerable(Of DataRow) = From row As DataRow In dt.Rows
-                                                                                              Where CType(row.Field(Of Integer?)(Fields.Grid_Columns.CalcStockLocationStockAnalysisID.ColumnName), Integer?) = pCalcStockLocationStockAnalysisID
+                                                                                              Where row.Field(Of Integer?)(Fields.Grid_Columns.CalcStockLocationStockAnalysisID.ColumnName) = pCalcStockLocationStockAnalysisID
                                                                 Select row
                             If SelectFrom.Any = False Then
                                 Dim pErrorText As String = r.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)

@@ -127,7 +127,7 @@ Public Class Configuration
   End Sub
 
   Public Overrides Sub ApplyInitialPermissions()
-    Dim screenFields = CType(Me.Fields, Fields)
+    Dim screenFields = Me.Fields
     With screenFields
       .AddStocktakeAssetButton.ControlPermissions.ApplyPermissionType()
       .EditStocktakeStockLocation_StockCageCompleteButton.ControlPermissions.ApplyPermissionType()
@@ -307,7 +307,7 @@ Public Class Configuration
   ''' </summary>
   Friend Sub SetContentPanelVisibility(isVisible As Boolean)
     With Fields
-      Dim contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = CType(RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), RalnoRo.WinForms.Layout.Panels.LayoutPanel)
+      Dim contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
       If contentPanel IsNot Nothing Then
         contentPanel.Visible = isVisible
         If isVisible Then

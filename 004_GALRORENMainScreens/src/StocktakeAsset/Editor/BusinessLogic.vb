@@ -178,7 +178,7 @@ Public Class BusinessLogic
             If .AssetTypeID.HasValue Then
                ' This sets the dependency layer of the model combo's permissions. RefreshState
                ' resets and sets only the state layer.
-               .AssetModelIDComboBox.ControlPermissions.DependencyPermissionType = CType(Security.PermissionType.Enabled, Security.PermissionType)
+               .AssetModelIDComboBox.ControlPermissions.DependencyPermissionType = Security.PermissionType.Enabled
 
                SCREENDATA.AssetModelIDComboBox_CACHEITEM = GALROREN.Common.Helpers.APSV.DataLayer.AssetModel_SimpleList.Get(Nothing, .AssetTypeID, False)
                ' A failed list load becomes a ScreenDataException and aborts the screen rather
@@ -194,7 +194,7 @@ Public Class BusinessLogic
                   WFSV.IsSuppressEvents = False
                End If
             Else
-               .AssetModelIDComboBox.ControlPermissions.DependencyPermissionType = CType(Security.PermissionType.Disabled, Security.PermissionType)
+               .AssetModelIDComboBox.ControlPermissions.DependencyPermissionType = Security.PermissionType.Disabled
             End If
          End With
       Catch ex As Structures.ScreenDataException

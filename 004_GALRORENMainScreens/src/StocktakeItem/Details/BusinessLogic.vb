@@ -354,7 +354,7 @@ Namespace StocktakeItem.Details
 
       With _cfg.Fields
 
-        If CType(column.Equals(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORFLAG)), Boolean) Then
+        If column.Equals(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORBUTTON) AndAlso CBool(row.Value(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORFLAG)) Then
           ' Under late binding, Nothing compares equal to "", so missing text and empty text both
           ' show the fallback message.
           If row.Value(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORTEXT) <> "" Then

@@ -244,7 +244,7 @@ Public Class Configuration
 
             End Select
 
-            CType(MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing), RalnoRo.WinForms.Layout.Panels.LayoutPanel).ResetScrollbars()
+            MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
             'Custom Screen Cache Invalidate Methods
             Me.CustomMethodResult = _customMethods.PostRefresh
             ' A failed PostRefresh is raised as a ScreenDataException so the catch below handles

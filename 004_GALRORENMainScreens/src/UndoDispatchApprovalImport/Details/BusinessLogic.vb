@@ -295,8 +295,8 @@ Namespace UndoDispatchApprovalImport.Details
                 ' gives "Valid Rows (12)".
                 If .DispatchOrderID IsNot Nothing Then
                     ' These tab keys must match the tab names used by the Tabs control.
-                    .Tabs.SetCaption("UndoDispatchApproval_ValidImport", "Valid Rows (" & CType(SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.DispatchOrder.Fields.UNDODISPATCHAPPROVALIMPORT_VALIDCOUNT, True), Integer?) & ")")
-                    .Tabs.SetCaption("UndoDispatchApproval_InvalidImport", "Invalid Rows (" & CType(SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.DispatchOrder.Fields.UNDODISPATCHAPPROVALIMPORT_INVALIDCOUNT, True), Integer?) & ")")
+                    .Tabs.SetCaption("UndoDispatchApproval_ValidImport", "Valid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.DispatchOrder.Fields.UNDODISPATCHAPPROVALIMPORT_VALIDCOUNT, True) & ")")
+                    .Tabs.SetCaption("UndoDispatchApproval_InvalidImport", "Invalid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.DispatchOrder.Fields.UNDODISPATCHAPPROVALIMPORT_INVALIDCOUNT, True) & ")")
                 Else
                     .Tabs.SetCaption("UndoDispatchApproval_ValidImport", "Valid Rows")
                     .Tabs.SetCaption("UndoDispatchApproval_InvalidImport", "Invalid Rows")
