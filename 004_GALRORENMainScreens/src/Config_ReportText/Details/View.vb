@@ -87,9 +87,7 @@ Namespace Config_ReportText.Details
                 }
             })
 
-            Dim screenPanel As LayoutPanel = New LayoutPanel(screenViewSections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
-
-            Return screenPanel
+            Return New LayoutPanel(screenViewSections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
 
         ''' <summary>

@@ -110,11 +110,8 @@ Namespace Contact_RepatAssetAllOwnerRecipient.List
 
             ' With AutoScroll on, an area smaller than 1150 by 200 shows scrollbars instead of
             ' shrinking the grid further.
-            Dim gridPanel As RalnoRo.WinForms.Layout.Panels.Panel = New RalnoRo.WinForms.Layout.Panels.Panel(screenSections) With {.AutoScrollMinSize = New Size(1150, 200),
-                                                               .AutoScroll = True}
-
-
-            Return gridPanel
+            Return New RalnoRo.WinForms.Layout.Panels.Panel(screenSections) With {.AutoScrollMinSize = New Size(1150, 200),
+                                                                                  .AutoScroll = True}
 
         End Function
 

@@ -120,9 +120,7 @@ Namespace Movement.List
 
       ' With AutoScroll on, an area narrower than 935 px or shorter than 200 px shows scroll bars
       ' instead of squeezing the grid below that size.
-      Dim filterPanel = New Panel(sections) With {.AutoScrollMinSize = New Size(935, 200), .AutoScroll = True}
-
-      Return filterPanel
+      Return New Panel(sections) With {.AutoScrollMinSize = New Size(935, 200), .AutoScroll = True}
     End Function
 
     ' Filter Panel

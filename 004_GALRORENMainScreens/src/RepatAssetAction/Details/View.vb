@@ -125,8 +125,7 @@ Namespace RepatAssetAction.Details
             sections(2).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.MainSaveButton, .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 100, .Padding = New Padding(0, 0, 10, 0)})
 
             ' Below 1150 x 447 the panel scrolls instead of shrinking its contents further.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 447), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 447), .AutoScroll = True}
         End Function
 
         Private Function GetSalesOrderLinePanel() As Layout.Panels.Panel
@@ -139,8 +138,7 @@ Namespace RepatAssetAction.Details
             sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.SalesOrderLineGrid, .WidthSizeType = System.Windows.Forms.SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)})
 
             ' With one percent section, the grid fills the tab. Below 1150 x 200 the tab scrolls.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 200), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 200), .AutoScroll = True}
         End Function
 
         Private Function GetRepatAssetAction_ValidImportPanel() As Layout.Panels.Panel
@@ -166,8 +164,7 @@ Namespace RepatAssetAction.Details
 
             ' 229 is the 39-high button section plus 190 for the grid. The invalid-import tab uses
             ' 68 + 190 = 258, so both grids get the same minimum height.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 229), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 229), .AutoScroll = True}
         End Function
 
         Private Function GetRepatAssetAction_InvalidImportPanel() As Layout.Panels.Panel
@@ -197,8 +194,7 @@ Namespace RepatAssetAction.Details
 
             ' 258 = 68 for the button section + 190 for the grid, matching the 229 = 39 + 190 on
             ' the valid-import tab.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 258), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 258), .AutoScroll = True}
         End Function
 
     End Class

@@ -92,8 +92,7 @@ Public Class View
     Sections(0).AddViewColumn(New ViewColumn() With {.WidthSizeType = Windows.Forms.SizeType.AutoSize, .Width = 100, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
     Sections(0).ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = Windows.Forms.SizeType.AutoSize, .Height = 100})
     Sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.SalesOrderLine_InvalidImportGrid, .WidthSizeType = Windows.Forms.SizeType.AutoSize, .Width = 100, .Padding = New Windows.Forms.Padding(0, 0, 0, 6)})
-    Dim MyPanel = New RalnoRo.WinForms.Layout.Panels.Panel(Sections, Nothing, Nothing) With {.AutoScrollMinSize = New System.Drawing.Size(1150, 200), .AutoScroll = True}
-    Return MyPanel
+    Return New RalnoRo.WinForms.Layout.Panels.Panel(Sections, Nothing, Nothing) With {.AutoScrollMinSize = New System.Drawing.Size(1150, 200), .AutoScroll = True}
   End Function
 #End Region
 

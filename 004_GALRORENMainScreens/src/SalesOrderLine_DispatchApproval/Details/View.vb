@@ -145,8 +145,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
       ' This uses WinForms auto-scroll. When the tab is smaller than 935 by 269, the panel scrolls
       ' rather than shrinking its content further. Change these numbers if the fixed heights or
       ' widths of the sections above change.
-      Dim panel = New Panel(sections) With {.AutoScrollMinSize = New Drawing.Size(935, 269), .AutoScroll = True}
-      Return panel
+      Return New Panel(sections) With {.AutoScrollMinSize = New Drawing.Size(935, 269), .AutoScroll = True}
     End Function
 
     Private Function GetFilterPanel() As Panels.Panel
@@ -231,8 +230,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
 
       ' The second argument is passed as given. Check it against the rows above whenever a filter
       ' is added or removed.
-      Dim panel = New Panel(sections, 1245)
-      Return panel
+      Return New Panel(sections, 1245)
 
     End Function
 

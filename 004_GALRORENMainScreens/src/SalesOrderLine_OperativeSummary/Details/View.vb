@@ -268,8 +268,7 @@ Namespace SalesOrderLine_OperativeSummary.Details
             panelViewSection(0).ViewColumns(0).AddRow()
             ' Each of the seven filters takes 23 (label) + 29 (control) + 12 (gap) = 64, so the
             ' fixed rows total 448. The top padding adds 20 more, giving 468.
-            Dim filterPanel = New Panel(panelViewSection, 517)
-            Return filterPanel
+            Return New Panel(panelViewSection, 517)
         End Function
     End Class
 End Namespace

@@ -170,9 +170,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
             ' Trailing row after the last spacer, added with no size settings.
             sections(0).ViewColumns(0).AddRow()
 
-            Dim p = New Panel(sections, 395)
-
-            Return p
+            Return New Panel(sections, 395)
         End Function
 
 #End Region

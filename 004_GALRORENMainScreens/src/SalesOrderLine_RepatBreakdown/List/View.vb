@@ -95,8 +95,7 @@ Public Class View
         ' The "Grid" key here is the name Initialise selects.
         _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel())
         screenLayout(1).ViewColumns(2).AddViewRow(New ViewRow() With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
-        Dim screen = New LayoutPanel(screenLayout) With {.Id = SCREEN_PANEL}
-        Return screen
+        Return New LayoutPanel(screenLayout) With {.Id = SCREEN_PANEL}
     End Function
 
     Private Function GetGridPanel() As Panel
@@ -116,9 +115,7 @@ Public Class View
         })
 
         ' Below 935 × 200 the panel scrolls instead of shrinking the grid further.
-        Dim panel = New Panel(tab) With {.AutoScrollMinSize = New Size(935, 200), .AutoScroll = True}
-
-        Return panel
+        Return New Panel(tab) With {.AutoScrollMinSize = New Size(935, 200), .AutoScroll = True}
     End Function
 
     Private Function GetFilterPanel() As Panel
@@ -170,9 +167,7 @@ Public Class View
         filter(0).ViewColumns(0).AddRow()
         ' The fixed rows total 11 pairs × (23 + 29 + 12) = 704 pixels, plus 20 of section padding.
         ' Adding or removing a filter pair changes this by 64.
-        Dim filterPanel = New Panel(filter, 715)
-
-        Return filterPanel
+        Return New Panel(filter, 715)
     End Function
 
 End Class

@@ -1194,13 +1194,12 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
     ''' </summary>
     Protected Function GetState() As State
       With _cfg.Fields
-        Dim state = New State(
+        Return New State(
           Add:=Not .SalesOrderID.HasValue,
           Edit:=.SalesOrderID.HasValue,
           HasNoGridData:=Grid_DATA.CacheItem Is Nothing OrElse IsEmpty(Grid_DATA.CacheItem.Data),
           HasNoLocationIDFilter:=Not .LocationIDFilterComboBox.SelectedValue.HasValue,
           IsNotOpenTransfer:=ExactMatch(.IsOpenTransfer, False))
-        Return state
       End With
     End Function
 

@@ -290,12 +290,10 @@ Public Class View
 
         ' With AutoScroll on and AutoScrollMinSize at 935 x 200, a panel smaller than that shows
         ' scroll bars rather than squeezing the grid further.
-        Dim ReportGridPanel = New RalnoRo.WinForms.Layout.Panels.Panel(sections) With {
+        Return New RalnoRo.WinForms.Layout.Panels.Panel(sections) With {
             .AutoScrollMinSize = New Size(935, 200),
             .AutoScroll = True
         }
-
-        Return ReportGridPanel
 
     End Function
 

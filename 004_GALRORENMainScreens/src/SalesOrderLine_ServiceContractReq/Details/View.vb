@@ -122,8 +122,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
 
             ' Scroll bars appear once the tab area is smaller than 935 by 447 px, instead of the
             ' grid and buttons being squeezed.
-            Dim p = New Panel(Sections) With {.AutoScrollMinSize = New System.Drawing.Size(935, 447), .AutoScroll = True}
-            Return p
+            Return New Panel(Sections) With {.AutoScrollMinSize = New System.Drawing.Size(935, 447), .AutoScroll = True}
         End Function
 
         ''' <summary>

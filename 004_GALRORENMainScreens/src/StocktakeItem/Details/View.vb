@@ -210,8 +210,7 @@ Namespace StocktakeItem.Details
             ' This row has no height set and no cells. It comes after all the fixed-height rows.
             Sections(0).ViewColumns(0).AddRow()
             'Overall panel
-            Dim FilterPanel = New Panel(Sections, 297)
-            Return FilterPanel
+            Return New Panel(Sections, 297)
         End Function
     End Class
 End Namespace

@@ -68,8 +68,7 @@ Public Class View
 
         ' The grid keeps at least 1150 by 200 pixels, and the panel scrolls when the visible area
         ' is smaller.
-        Dim pnl = New Panel(list) With {.AutoScrollMinSize = New Size(1150, 200), .AutoScroll = True}
-        Return pnl
+        Return New Panel(list) With {.AutoScrollMinSize = New Size(1150, 200), .AutoScroll = True}
     End Function
 
 End Class

@@ -81,8 +81,7 @@ Namespace UndoRepatAssetActionImport.Details
 
             ' 229 is the 39-high button section plus 190 for the grid. The invalid-import tab uses
             ' 68 + 190 = 258, so both grids get the same minimum height.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 229), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 229), .AutoScroll = True}
         End Function
 
         Private Function GetUndoRepatAssetAction_InvalidImportPanel() As Layout.Panels.Panel
@@ -112,8 +111,7 @@ Namespace UndoRepatAssetActionImport.Details
 
             ' 258 = 68 for the button section + 190 for the grid, matching the 229 = 39 + 190 on
             ' the valid-import tab.
-            Dim p = New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 258), .AutoScroll = True}
-            Return p
+            Return New Layout.Panels.Panel(sections) With {.AutoScrollMinSize = New Size(1150, 258), .AutoScroll = True}
         End Function
 
     End Class
