@@ -55,7 +55,7 @@ Public Class BusinessLogic
       Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration),
                                                                  New FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ClientID,
                                                                                                           .FileName = _cfg.Fields.AssetServiceItemFullName,
-                                                                                                          .FileSubTypeID = 1,
+                                                                                                          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.AssetServiceFile),
                                                                                                           .SourceFilePath = _cfg.Fields.SourceFilePath})
       ' Any dialog result other than Cancel runs PostNav, not only OK.
       If Not (screenResult.Result = DialogResult.Cancel) Then
@@ -91,7 +91,7 @@ Public Class BusinessLogic
       Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration),
                                                                  New FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ClientID,
                                                                                                           .FileName = _cfg.Fields.AssetServiceItemFullName,
-                                                                                                          .FileSubTypeID = 1,
+                                                                                                          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.AssetServiceFile),
                                                                                                           .SourceFilePath = _cfg.Fields.SourceFilePath})
       If Not (screenResult.Result = DialogResult.Cancel) Then
         Try

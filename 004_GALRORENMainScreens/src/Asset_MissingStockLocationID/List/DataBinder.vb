@@ -169,7 +169,7 @@ Namespace Asset_MissingStockLocationID.List
       If _cfg.IsInitialised = False AndAlso _cfg.SpawnParameters.HasSpawnCallValue = False Then
         ' Only users with UserRoleID 3 get themselves as the default; everyone else starts with no
         ' user filter.
-        screenFields.LastProcessedByUIDFilterComboBox.SelectedValue = If(WFSV.CurrentUser.UserRoleID = 3, WFSV.CurrentUser.UserID, Nothing)
+        screenFields.LastProcessedByUIDFilterComboBox.SelectedValue = If(WFSV.CurrentUser.UserRoleID = CInt(Common.DAL.Constants.Enums.DBUserRole.Operative), WFSV.CurrentUser.UserID, Nothing)
       End If
 
       FILTER_PANEL_DATA.LocationID_CACHEITEM = APSV.DataLayer.Location.Get()

@@ -216,11 +216,11 @@ Namespace ClientInvoice.Details
         ' initialised, whatever ClientInvoiceID holds. After initialisation, refreshes leave the
         ' value alone. The same pairing applies to the three flags that follow.
         If Not .ClientInvoiceID Is Nothing AndAlso Not _cfg.IsInitialised Then
-          .FileSubTypeID = 14
+          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceDocument)
         End If
 
         If .ClientInvoiceID Is Nothing AndAlso Not _cfg.IsInitialised Then
-          .FileSubTypeID = 14
+          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceDocument)
         End If
 
         ' Starts False on first load and is passed to ClientInvoiceFile.Save for each uploaded

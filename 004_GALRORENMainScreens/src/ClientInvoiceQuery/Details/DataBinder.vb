@@ -100,10 +100,10 @@ Namespace ClientInvoiceQuery.Details
 				' Taken together with the next check, FileSubTypeID is set only on first load,
 				' whether or not an ID exists. Later refreshes keep the current value.
 				If .ClientInvoiceQueryID.HasValue AndAlso Not _cfg.IsInitialised Then
-					.FileSubTypeID = 15
+					.FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceQueryFile)
 				End If
 				If Not .ClientInvoiceQueryID.HasValue AndAlso Not _cfg.IsInitialised Then
-					.FileSubTypeID = 15
+					.FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceQueryFile)
 				End If
 				If .ClientInvoiceQueryID.HasValue Then
 					.QueryByTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.ClientInvoiceQuery.Fields.QUERYBYTEXT, True)

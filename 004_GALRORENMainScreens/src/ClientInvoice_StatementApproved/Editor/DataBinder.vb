@@ -81,8 +81,8 @@ Public Class DataBinder
 
             ' These defaults apply only on first load, whether or not an invoice ID is set. Later
             ' refreshes keep the current values.
-            If .ClientInvoiceID.HasValue AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 13
-            If .ClientInvoiceID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 13
+            If .ClientInvoiceID.HasValue AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceApproval)
+            If .ClientInvoiceID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ClientInvoiceApproval)
             If .ClientInvoiceID.HasValue AndAlso Not _cfg.IsInitialised Then .IsClientVisible = False
             If .ClientInvoiceID Is Nothing AndAlso Not _cfg.IsInitialised Then .IsClientVisible = False
             If .ClientInvoiceID.HasValue AndAlso Not _cfg.IsInitialised Then .IsInvoice = False

@@ -70,7 +70,7 @@ Namespace DispatchOrder.Details
                 ' The suggested file name ends in a timestamp to the second (yyyy-MM-dd-HH-mm-ss),
                 ' so attachments made within the same second get the same name. The client is
                 ' taken from the consignment client combo.
-                Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration), New GALROREN.Main.Screens.FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ConsignmentClientIDComboBox.SelectedValue, .FileName = $"Dispatch Oder {_cfg.Fields.DispatchOrderNoTextTextBox.Value} - {Common.Helpers.APSV.SysDateTime:yyyy-MM-dd-HH-mm-ss}", .FileSubTypeID = 6, .SourceFilePath = _cfg.Fields.SourceFilePath})
+                Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.FileRef.Editor.Configuration), New GALROREN.Main.Screens.FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ConsignmentClientIDComboBox.SelectedValue, .FileName = $"Dispatch Oder {_cfg.Fields.DispatchOrderNoTextTextBox.Value} - {Common.Helpers.APSV.SysDateTime:yyyy-MM-dd-HH-mm-ss}", .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.DispatchOrderFile), .SourceFilePath = _cfg.Fields.SourceFilePath})
 
                 ' A cancelled editor skips the post-navigation hook, so the hook only sees fields
                 ' from a completed dialog.
@@ -114,7 +114,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
                 ' The movement list is opened filtered to this order as the chargeable dispatch
                 ' order, with a fixed movement type.
-                App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Movement.List.Configuration), New GALROREN.Main.Screens.Movement.List.SpawnParameters With {.ChargeableDispatchOrderID = _cfg.Fields.DispatchOrderID, .MovementTypeID = 2})
+                App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Movement.List.Configuration), New GALROREN.Main.Screens.Movement.List.SpawnParameters With {.ChargeableDispatchOrderID = _cfg.Fields.DispatchOrderID, .MovementTypeID = CInt(Common.DAL.Constants.Enums.MovementType.Moved)})
             End With
         End Sub
         Public Sub MAIN_EDITADDRESSBUTTON_Click(sender As Object, e As EventArgs)

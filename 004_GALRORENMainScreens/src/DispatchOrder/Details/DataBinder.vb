@@ -192,8 +192,8 @@ Public Class DataBinder
 			' Together with the next line, this sets FileSubTypeID to 6 on the first load whether
 			' or not the order exists. Later refreshes keep the current value. SaveFile passes it
 			' to the upload.
-			If .DispatchOrderID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 6
-			If .DispatchOrderID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 6
+			If .DispatchOrderID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.DispatchOrderFile)
+			If .DispatchOrderID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.DispatchOrderFile)
 			'*CacheItem is reused in controls below, so need to reload
 			If .DispatchToClientIDComboBox.SelectedValue IsNot Nothing Then
 				.DispatchToAddressIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled

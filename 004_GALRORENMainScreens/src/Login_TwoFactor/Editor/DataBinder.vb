@@ -80,13 +80,13 @@ Namespace Login_TwoFactor.Editor
 
                 .TwoFactorTypeID = .TwoFactorTypeIDComboBox.SelectedValue
 
-                If .TwoFactorTypeID = 1 Then
+                If .TwoFactorTypeID = CInt(Common.DAL.Constants.Enums.TwoFactorType.Email) Then
                     Dim result = SecurityHelper.TwoFactorAccessCodeRequest(.VerifyLoginResult.DBUserID, .LoginCredentials.SecurityWebServiceURL)
                     If result.IsCriticalError Then
                         MessageBoxHelper.ShowOK(result.CriticalErrorMessage, True)
                         Return False
                     End If
-                ElseIf .TwoFactorTypeID = 2 AndAlso Not .VerifyLoginResult.IsTwoFactorAuthenticatorEmailSent Then
+                ElseIf .TwoFactorTypeID = CInt(Common.DAL.Constants.Enums.TwoFactorType.AuthenticatorApp) AndAlso Not .VerifyLoginResult.IsTwoFactorAuthenticatorEmailSent Then
                     Dim result = SecurityHelper.TwoFactorAuthenticatorRequest(.VerifyLoginResult.DBUserID, .LoginCredentials.SecurityWebServiceURL)
                     If result.IsCriticalError Then
                         MessageBoxHelper.ShowOK(result.CriticalErrorMessage, True)

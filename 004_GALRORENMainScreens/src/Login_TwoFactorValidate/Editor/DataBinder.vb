@@ -25,7 +25,7 @@ Namespace Login_TwoFactorValidate.Editor
                 .TwoFactorTypeID = _cfg.SpawnParameters.TwoFactorTypeID
                 .VerifyLoginResult = _cfg.SpawnParameters.VerifyLoginResult
 
-                .HeaderPanelSubTitleLabel.Caption = If(.TwoFactorTypeID = 2, $"Enter the code shown in your {APSV.AuthenticatorAppName} App", $"Enter the code emailed to {.VerifyLoginResult.MaskedEmailAddress}")
+                .HeaderPanelSubTitleLabel.Caption = If(.TwoFactorTypeID = CInt(Common.DAL.Constants.Enums.TwoFactorType.AuthenticatorApp), $"Enter the code shown in your {APSV.AuthenticatorAppName} App", $"Enter the code emailed to {.VerifyLoginResult.MaskedEmailAddress}")
                 If .VerifyLoginResult.TwoFactorExpiryDays.HasValue Then .IsTrustDeviceCheckBox_Label.Caption = $"Trust for {.VerifyLoginResult.TwoFactorExpiryDays} days?:"
 
                 .AccessCodeTextBox.Value = Nothing

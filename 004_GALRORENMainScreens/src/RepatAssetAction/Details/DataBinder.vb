@@ -94,8 +94,8 @@ Public Class DataBinder
       If .RepatAssetActionID IsNot Nothing Then .ClaimOwnershipYNAnswerID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.RepatAssetAction.Fields.CLAIMOWNERSHIPYNANSWERID, True)
       ' FileSubTypeID is set on the first load whether or not a record exists. SaveFile reads
       ' .FileSubTypeID.Value, so it must be set before any file is uploaded.
-      If .RepatAssetActionID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 9
-      If .RepatAssetActionID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 9
+      If .RepatAssetActionID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.RepatAssetAction)
+      If .RepatAssetActionID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.RepatAssetAction)
       If .RepatAssetActionID IsNot Nothing Then .ActionTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.RepatAssetAction.Fields.ACTIONTEXT, True)
       If .RepatAssetActionID IsNot Nothing Then .ClaimOwnershipYNAnswerNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.RepatAssetAction.Fields.CLAIMOWNERSHIPYNANSWERNAME, True)
       If .RepatAssetActionID IsNot Nothing Then .CommitedTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.RepatAssetAction.Fields.COMMITEDTEXT, True)

@@ -119,7 +119,7 @@ Namespace SalesOrder.Details
       openResult = App.MainForm.OpenDialog(GetType(FileRef.Editor.Configuration), _
                                            New FileRef.Editor.SpawnParameters With {.ClientID = _cfg.Fields.ConsignmentClientID, _
                                                                             .FileName = String.Format("Consignment Order {0} - {1:yyyy-MM-dd-HH-mm-ss}", _cfg.Fields.SalesOrderNoTextBox.Value, APSV.SysDateTime), _
-                                                                            .FileSubTypeID = 7, _
+                                                                            .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.SalesOrderFile), _
                                                                             .SourceFilePath = _cfg.Fields.SourceFilePath})
 
       ' The post-navigation hook runs only when the editor was not cancelled, and it receives the
@@ -240,7 +240,7 @@ Namespace SalesOrder.Details
         If .IsServiceContractTransfer.GetValueOrDefault Then
           App.MainForm.OpenScreen(GetType(SalesOrderLine_ServiceContractTransfer.Details.Configuration), _
                                   New SalesOrderLine_ServiceContractTransfer.Details.SpawnParameters With {.ConsignmentClientID = _cfg.Fields.ConsignmentClientID, _
-                                                .FilterAssetStatusID = -2, _
+                                                .FilterAssetStatusID = CInt(Common.DAL.Constants.Enums.AssetStatus.CompositeIsAllProcessingComplete), _
                                                 .LocationID = _cfg.Fields.LocationID, _
                                                 .SalesOrderID = _cfg.Fields.SalesOrderID}, False)
         ElseIf .IsRepatriationTransfer.GetValueOrDefault Then
@@ -249,7 +249,7 @@ Namespace SalesOrder.Details
           ' the service contract branch above, ConsignmentClientID carries the order's own client.
           App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatriationTransfer.Details.Configuration), _
                                   New SalesOrderLine_RepatriationTransfer.Details.SpawnParameters With {.ConsignmentClientID = _cfg.Fields.RepatriatedFromClientID, _
-                                                .FilterAssetStatusID = -5, _
+                                                .FilterAssetStatusID = CInt(Common.DAL.Constants.Enums.AssetStatus.CompositeIsAllInStock), _
                                                 .LocationID = _cfg.Fields.LocationID, _
                                                 .OwnerClientID = _cfg.Fields.ConsignmentClientID, _
                                                 .SalesOrderID = _cfg.Fields.SalesOrderID}, False)

@@ -24,7 +24,7 @@ Public Class CustomMethods
 
     Friend Function CHECKINSALESORDERBUTTON_PreNav(sender As Object, e As EventArgs) As Common.Structures.ICustomMethodResult
         ' Any other status value lets navigation continue.
-        If _cfg.Fields.SalesOrderStatusID = 8 Then
+        If _cfg.Fields.SalesOrderStatusID = CInt(Common.DAL.Constants.Enums.SalesOrderStatus.CheckInPartial) Then
             Return New Common.Structures.CustomMethodValidation("Delivery Pallet check in must be completed")
         Else
             Return New Common.Structures.CustomMethodSuccess

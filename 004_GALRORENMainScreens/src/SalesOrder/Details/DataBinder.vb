@@ -448,10 +448,10 @@ Namespace SalesOrder.Details
           ' FileSubTypeID is set to 7 on first entry whether or not an order is loaded. Later
           ' refreshes keep whatever value it already holds. SaveFile reads FileSubTypeID.Value, so
           ' it relies on this value being set.
-          .FileSubTypeID = 7
+          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.SalesOrderFile)
         End If
         If (.SalesOrderID Is Nothing) AndAlso (Not _cfg.IsInitialised) Then
-          .FileSubTypeID = 7
+          .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.SalesOrderFile)
         End If
 
         If (.SalesOrderID IsNot Nothing) Then

@@ -135,7 +135,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                             ' Opens the dispatch order list filtered to this row's owner and
                             ' consignment clients, limited to repatriation.
                             Dim spawnParameters As New Screens.DispatchOrder.List.SpawnParameters With {
-                                .FilterDispatchOrderStatusID = 1,
+                                .FilterDispatchOrderStatusID = CInt(Common.DAL.Constants.Enums.DispatchOrderStatus.Open),
                                 .OwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID),
                                 .ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),
                                 .IsRepatriation = True
@@ -149,7 +149,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                             ' Opens batch destruction approval for this row's asset type and
                             ' clients, with the approval date preset to APSV.SysDate.
                             Dim spawnParameters As New Screens.SalesOrderLine_BatchDestructionApproval.Details.SpawnParameters With {
-                                .AssetStatusID = 20,
+                                .AssetStatusID = CInt(Common.DAL.Constants.Enums.AssetStatus.RepatAsset),
                                 .AssetTypeID = row.Value(Fields.Grid_Columns.AssetTypeID),
                                 .CompositeOwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID),
                                 .ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),

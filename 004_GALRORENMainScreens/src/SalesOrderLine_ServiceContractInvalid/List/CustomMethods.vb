@@ -48,7 +48,7 @@ Public Class CustomMethods
         ' edit it before saving. Elsewhere it is saved directly after a yes/no prompt.
         If APSV.AppInstance = DAL.Constants.Enums.DBAppInstance.HAR Then
 
-            Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(SalesOrder_Add.Editor.Configuration), New SalesOrder_Add.Editor.SpawnParameters With {.ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID), .SalesOrderTypeID = 7, .InvalidAssetCount = row.Value(Fields.Grid_Columns.InvalidServiceContractCount)})
+            Dim screenResult As ScreenResult = App.MainForm.OpenDialog(GetType(SalesOrder_Add.Editor.Configuration), New SalesOrder_Add.Editor.SpawnParameters With {.ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID), .SalesOrderTypeID = CInt(Common.DAL.Constants.Enums.SalesOrderType.InvalidServiceContractTransfer), .InvalidAssetCount = row.Value(Fields.Grid_Columns.InvalidServiceContractCount)})
 
             Dim editorFields As SalesOrder_Add.Editor.Fields = screenResult.Fields
             ' Any dialog result other than Cancel is treated as saved, and the new order ID is

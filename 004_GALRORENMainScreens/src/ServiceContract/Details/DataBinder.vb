@@ -293,9 +293,9 @@ Namespace ServiceContract.Details
 
                 ' Both branches set 8 on first initialisation, so FileSubTypeID has a value
                 ' whether or not a contract is loaded. SaveFile reads it with .Value.
-                If .ServiceContractID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 8
+                If .ServiceContractID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ServiceContractFile)
 
-                If .ServiceContractID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = 8
+                If .ServiceContractID Is Nothing AndAlso Not _cfg.IsInitialised Then .FileSubTypeID = CInt(Common.DAL.Constants.Enums.FileSubType.ServiceContractFile)
 
                 WFSV.IsSuppressEvents = False
 

@@ -76,7 +76,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
 				If .StocktakeStockLocationID.HasValue Then .StockLocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StocktakeStockLocation.Fields.STOCKLOCATIONID, True)
 				If Not .StocktakeStockLocationID.HasValue AndAlso Not _cfg.IsInitialised Then .StockLocationID = _cfg.SpawnParameters.StockLocationID
 				If .StocktakeStockLocationID.HasValue Then .StocktakeTypeID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StocktakeStockLocation.Fields.STOCKTAKETYPEID, True)
-				If Not .StocktakeStockLocationID.HasValue AndAlso Not _cfg.IsInitialised Then .StocktakeTypeID = 2
+				If Not .StocktakeStockLocationID.HasValue AndAlso Not _cfg.IsInitialised Then .StocktakeTypeID = CInt(Common.DAL.Constants.Enums.StocktakeType.StockCageAssetWithResort)
 				If .StocktakeStockLocationID.HasValue Then .LocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StocktakeStockLocation.Fields.LOCATIONID, True)
 				If Not .StocktakeStockLocationID.HasValue AndAlso .StockLocationID.HasValue Then .LocationID = APSV.DataLayer.StockLocation_StockCage.Get(.StockLocationID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_StockCage.Fields.LOCATIONID, True)
 				If .StocktakeStockLocationID.HasValue Then .StockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StocktakeStockLocation.Fields.STOCKLOCATIONNAME, True)
