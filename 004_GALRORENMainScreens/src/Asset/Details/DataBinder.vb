@@ -305,18 +305,18 @@ Namespace Asset.Details
 
               For Each errorRow As DataRow In .SalesOrderLine_ByAssetIDGrid.ErrorData.Rows
 
-                Dim sosoSalesOrderLineID As Integer? = errorRow.Field( Of Integer? )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName )
-                If sosoSalesOrderLineID.HasValue Then
+                Dim errorSalesOrderLineID As Integer? = errorRow.Field( Of Integer? )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName )
+                If errorSalesOrderLineID.HasValue Then
                   Dim row As DataRow = gridData.Rows.Cast( Of Object )() _
                                                     .Select( Function( tRow ) DirectCast( tRow, DataRow ) ) _
-                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName ) = sosoSalesOrderLineID ) _
+                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName ) = errorSalesOrderLineID ) _
                                                     .Select( Function( tRow ) tRow ).FirstOrDefault()
 
                   If row Is Nothing Then
-                    Dim errr As String = errorRow.Field( Of String )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
+                    Dim errorText As String = errorRow.Field( Of String )( Fields.SalesOrderLine_ByAssetIDGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
                     ' Only the error text from its first '*' onward is kept. For example, "abc
                     ' *Row invalid" becomes "*Row invalid".
-                    listOfErrors.Add( $"{Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName}: {sosoSalesOrderLineID}{vbCrLf}{errr.Substring( errr.IndexOf( "*"c ) )}{vbCrLf}" )
+                    listOfErrors.Add( $"{Fields.SalesOrderLine_ByAssetIDGrid_Columns.SalesOrderLineID.ColumnName}: {errorSalesOrderLineID}{vbCrLf}{errorText.Substring( errorText.IndexOf( "*"c ) )}{vbCrLf}" )
                   Else
                     ' The fresh row is overwritten in place, so the failed edit keeps that row's
                     ' position in the grid.
@@ -403,16 +403,16 @@ Namespace Asset.Details
 
               For Each errorRow As DataRow In .SalesOrderLine_AuditTrailGrid.ErrorData.Rows
 
-                Dim sosoSalesOrderLineID As Integer? = errorRow.Field( Of Integer? )( Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName )
-                If sosoSalesOrderLineID.HasValue Then
+                Dim errorSalesOrderLineID As Integer? = errorRow.Field( Of Integer? )( Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName )
+                If errorSalesOrderLineID.HasValue Then
                   Dim row As DataRow = gridData.Rows.Cast( Of Object )() _
                                                     .Select( Function( tRow ) DirectCast( tRow, DataRow ) ) _
-                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName ) = sosoSalesOrderLineID ) _
+                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName ) = errorSalesOrderLineID ) _
                                                     .Select( Function( tRow ) tRow ).FirstOrDefault()
 
                   If row Is Nothing Then
-                    Dim errr As String = errorRow.Field( Of String )( Fields.SalesOrderLine_AuditTrailGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
-                    listOfErrors.Add( $"{Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName}: {sosoSalesOrderLineID}{vbCrLf}{errr.Substring( errr.IndexOf( "*"c ) )}{vbCrLf}" )
+                    Dim errorText As String = errorRow.Field( Of String )( Fields.SalesOrderLine_AuditTrailGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
+                    listOfErrors.Add( $"{Fields.SalesOrderLine_AuditTrailGrid_Columns.SalesOrderLineID.ColumnName}: {errorSalesOrderLineID}{vbCrLf}{errorText.Substring( errorText.IndexOf( "*"c ) )}{vbCrLf}" )
                   Else
                     gridData.Rows( gridData.Rows.IndexOf( row ) ).ItemArray = errorRow.ItemArray
                   End If
@@ -486,16 +486,16 @@ Namespace Asset.Details
 
               For Each errorRow As DataRow In .MovementGrid.ErrorData.Rows
 
-                Dim sosoMovementID As Integer? = errorRow.Field( Of Integer? )( Fields.MovementGrid_Columns.MovementID.ColumnName )
-                If sosoMovementID.HasValue Then
+                Dim errorMovementID As Integer? = errorRow.Field( Of Integer? )( Fields.MovementGrid_Columns.MovementID.ColumnName )
+                If errorMovementID.HasValue Then
                   Dim row As DataRow = gridData.Rows.Cast( Of Object )() _
                                                     .Select( Function( tRow ) DirectCast( tRow, DataRow ) ) _
-                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.MovementGrid_Columns.MovementID.ColumnName ) = sosoMovementID ) _
+                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.MovementGrid_Columns.MovementID.ColumnName ) = errorMovementID ) _
                                                     .Select( Function( tRow ) tRow ).FirstOrDefault()
 
                   If row Is Nothing Then
-                    Dim errr As String = errorRow.Field( Of String )( Fields.MovementGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
-                    listOfErrors.Add( $"{Fields.MovementGrid_Columns.MovementID.ColumnName}: {sosoMovementID}{vbCrLf}{errr.Substring( errr.IndexOf( "*"c ) )}{vbCrLf}" )
+                    Dim errorText As String = errorRow.Field( Of String )( Fields.MovementGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
+                    listOfErrors.Add( $"{Fields.MovementGrid_Columns.MovementID.ColumnName}: {errorMovementID}{vbCrLf}{errorText.Substring( errorText.IndexOf( "*"c ) )}{vbCrLf}" )
                   Else
                     gridData.Rows( gridData.Rows.IndexOf( row ) ).ItemArray = errorRow.ItemArray
                   End If
@@ -569,16 +569,16 @@ Namespace Asset.Details
 
               For Each errorRow As DataRow In .AssetStorageGrid.ErrorData.Rows
 
-                Dim sosoAssetStorageID As Integer? = errorRow.Field( Of Integer? )( Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName )
-                If sosoAssetStorageID.HasValue Then
+                Dim errorAssetStorageID As Integer? = errorRow.Field( Of Integer? )( Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName )
+                If errorAssetStorageID.HasValue Then
                   Dim row As DataRow = gridData.Rows.Cast( Of Object )() _
                                                     .Select( Function( tRow ) DirectCast( tRow, DataRow ) ) _
-                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName ) = sosoAssetStorageID ) _
+                                                    .Where( Function( r ) r.Field( Of Integer? )( Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName ) = errorAssetStorageID ) _
                                                     .Select( Function( tRow ) tRow ).FirstOrDefault()
 
                   If row Is Nothing Then
-                    Dim errr As String = errorRow.Field( Of String )( Fields.AssetStorageGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
-                    listOfErrors.Add( $"{Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName}: {sosoAssetStorageID}{vbCrLf}{errr.Substring( errr.IndexOf( "*"c ) )}{vbCrLf}" )
+                    Dim errorText As String = errorRow.Field( Of String )( Fields.AssetStorageGrid_Columns.COLUMN_ERRORTEXT.ColumnName )
+                    listOfErrors.Add( $"{Fields.AssetStorageGrid_Columns.AssetStorageID.ColumnName}: {errorAssetStorageID}{vbCrLf}{errorText.Substring( errorText.IndexOf( "*"c ) )}{vbCrLf}" )
                   Else
                     gridData.Rows( gridData.Rows.IndexOf( row ) ).ItemArray = errorRow.ItemArray
                   End If

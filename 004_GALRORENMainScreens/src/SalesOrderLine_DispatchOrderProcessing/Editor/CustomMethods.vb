@@ -201,9 +201,9 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
           ' The suggestion is refreshed before the insert result is checked, so even a failed
           ' insert picks up a location that matches. The duplicate-key branch below reads
           ' SuggestedStockLocationID, so this call must stay ahead of it.
-          Dim ressssss As Structures.ICustomMethodResult = SetSuggestedStockLocationName(sender, e)
+          Dim suggestionResult As Structures.ICustomMethodResult = SetSuggestedStockLocationName(sender, e)
 
-          If Not ressssss.Success Then Return ressssss
+          If Not suggestionResult.Success Then Return suggestionResult
 
           If Not res.Success Then
 
