@@ -334,10 +334,11 @@ Namespace StockLocation_StockCage.List
 
         'Set Filter values to Spawn defaults
         '-----------------------------------------------------------------------------------------------------
-        .FilterStockLocationStatusIDFilterComboBox.SelectedValue = CType(-1, Integer?)
-        ' The status filter, just above, goes back to -1 rather than Nothing; every other combo,
-        ' text box and date is emptied.
         .StockLocationNameFilterTextBox.Value = Nothing
+        ' The name goes first, as emptying it restores the reset snapshot over the status filter.
+        ' The status filter goes back to -1 rather than Nothing; every other combo, text box and
+        ' date is emptied.
+        .FilterStockLocationStatusIDFilterComboBox.SelectedValue = CType(-1, Integer?)
         .LocationIDFilterComboBox.SelectedValue = Nothing
         .StockLocationStockLocationIDFilterComboBox.SelectedValue = Nothing
         .HandlingUnitStockLocationNameFilterTextBox.Value = Nothing
