@@ -162,6 +162,30 @@ Public Class SchedulerTests
     Assert.Equal("Invoice Sent", CStr(Scalar("SELECT InvoiceStatusName FROM dbo.ClientInvoice WHERE ClientInvoiceID = @p0", invoiceId)))
   End Sub
 
+  ''' <summary>
+  ''' Client Invoice File Generate (766), with statement files generated: a confirmed statement waiting for its file gets
+  ''' its asset activity data file and its PDF; the job run again makes none.
+  ''' </summary>
+  <Fact>
+  Public Sub ClientInvoiceFileGenerateFilesAConfirmedStatementOnce()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim order = NewOrder(_db, "Statement file client " & tag)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "FIL-" & tag)
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim invoiceId = CInt(Scalar("SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+    Assert.True(dal.ClientInvoice_StatementConfirmed.Execute(invoiceId).Success)
+    Scalar("UPDATE dbo.Config SET IsClientInvoiceFileGenerate = true")
+
+    For run = 1 To 2
+      Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomClientInvoiceFileGenerate, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+      Assert.False(result.IsCriticalError, result.ResultText())
+      Assert.Equal(2, CInt(Scalar("SELECT count(*) FROM dbo.ClientInvoiceFile WHERE ClientInvoiceID = @p0", invoiceId)))
+    Next
+  End Sub
+
   ''' <summary>Address_DeleteOrphans (286): an address no row points to goes, a contact's stays.</summary>
   <Fact>
   Public Sub AddressDeleteOrphansDeletesOnlyUnreferencedAddresses()

@@ -46,6 +46,7 @@ Namespace Global.GALROREN.Common.Jobs
         clientCostCentreID:=Nothing,
         notInClientInvoiceFileTypeID:=Nothing,
         clientInvoiceFileTypeID:=Nothing,
+        filterInvoiceStatusID:=DAL.Constants.Enums.ClientInvoiceStatus.StatementConfirmedPendingFile,
         filterList:=Nothing,
         maxQueryTimeoutSeconds:=9)
       If Not cacheItem.Success Then
