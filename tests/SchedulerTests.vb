@@ -164,7 +164,7 @@ Public Class SchedulerTests
 
   ''' <summary>
   ''' Client Invoice File Generate (766), with statement files generated: a confirmed statement waiting for its file gets
-  ''' its asset activity data file and its PDF; the job run again makes none.
+  ''' its asset activity data file, kept as a CSV file, and its PDF; the job run again makes none.
   ''' </summary>
   <Fact>
   Public Sub ClientInvoiceFileGenerateFilesAConfirmedStatementOnce()
@@ -183,6 +183,7 @@ Public Class SchedulerTests
       Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomClientInvoiceFileGenerate, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
       Assert.False(result.IsCriticalError, result.ResultText())
       Assert.Equal(2, CInt(Scalar("SELECT count(*) FROM dbo.ClientInvoiceFile WHERE ClientInvoiceID = @p0", invoiceId)))
+      Assert.Equal(1, CInt(Scalar("SELECT count(*) FROM dbo.ClientInvoiceFile WHERE ClientInvoiceID = @p0 AND IsCSVFile AND NOT IsPDFFile", invoiceId)))
     Next
   End Sub
 

@@ -105,8 +105,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
@@ -139,8 +139,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
@@ -173,8 +173,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
@@ -207,8 +207,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
@@ -241,8 +241,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
@@ -275,8 +275,8 @@ Namespace Global.GALROREN.Common.Jobs
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
                                                                                                  fileRefID:=uploadFileResult.FileRefID,
-                                                                                                 isPDFFile:=True,
-                                                                                                 isCSVFile:=False,
+                                                                                                 isPDFFile:=False,
+                                                                                                 isCSVFile:=True,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
                 Return JobCriticalErrorResult(procResult)
