@@ -240,6 +240,17 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub EnterInAFilterBoxIsReportedOnce()
+        ' A list's name filter box: one Enter raises EnterKeyPressed once, so the list is filtered once.
+        Dim box As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.IsFilter = True}
+        Dim inner = box.Controls.Cast(Of System.Windows.Forms.Control)().Single().Controls.OfType(Of System.Windows.Forms.TextBox)().Single()
+        Dim count = 0
+        AddHandler box.EnterKeyPressed, Sub(s, e) count += 1
+        GetType(System.Windows.Forms.Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(inner, {New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.Enter)})
+        Assert.Equal(1, count)
+    End Sub
+
+    <Fact>
     Public Sub DatePickedOnAMonthFirstMachineKeepsItsDayAndMonth()
         ' A date-only picker where the culture puts the month first: the 25th of April at 10:30 stays
         ' that day, its time dropped.

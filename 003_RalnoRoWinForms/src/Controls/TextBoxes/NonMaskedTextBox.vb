@@ -194,7 +194,6 @@ Namespace Controls.TextBoxes
         Public Sub New()
             Me.InitializeComponent()
             Me.TelerikEditBox.Font = StyleHelper.GetFont(8.25F, False, False)
-            AddHandler Me.TelerikEditBox.KeyDown, AddressOf Me.EditBox_GenericKeyDown
         End Sub
 
         Public Sub ResetPrevText()
