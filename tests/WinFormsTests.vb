@@ -251,6 +251,14 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub ScrollbarsResetOnAPanelOfSections()
+        ' A panel built from view sections holds section panels, not scrolling panels: they are passed over.
+        Dim sections As New List(Of RalnoRo.WinForms.Layout.Views.ViewSection) From {New RalnoRo.WinForms.Layout.Views.ViewSection()}
+        Dim panel As New RalnoRo.WinForms.Layout.Panels.LayoutPanel(sections)
+        panel.ResetScrollbars()
+    End Sub
+
+    <Fact>
     Public Sub DatePickedOnAMonthFirstMachineKeepsItsDayAndMonth()
         ' A date-only picker where the culture puts the month first: the 25th of April at 10:30 stays
         ' that day, its time dropped.

@@ -152,7 +152,7 @@ Namespace Layout.Panels
 
         Public Sub ResetScrollbars()
             ' Only auto-scrolling child panels are moved back to the top-left.
-            For Each childPanel As Panel In Controls
+            For Each childPanel As Panel In Controls.OfType(Of Panel)()
                 If childPanel.AutoScroll Then childPanel.AutoScrollPosition = New Point(0, 0)
             Next
         End Sub
