@@ -103,7 +103,6 @@ Public Class MaskedNumericTextBox(Of T)
 
     Public Sub New()
 
-        AddHandler TelerikMaskedEditBox.KeyDown, AddressOf EditBox_GenericKeyDown
 
     End Sub
 
@@ -111,7 +110,7 @@ Public Class MaskedNumericTextBox(Of T)
 
 #Region " Methods "
 
-    Protected Overrides Sub EditBox_GenericKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TelerikMaskedEditBox.KeyDown
+    Protected Overrides Sub EditBox_GenericKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
 
         MyBase.EditBox_GenericKeyDown(sender, e)
 
