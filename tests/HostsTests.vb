@@ -281,6 +281,23 @@ Public Class HostsTests
     File.Delete(source)
   End Sub
 
+  ''' <summary>When blob storage refuses an upload (FileUploadHelper, BlobUploadHelper), the FileRef saved for it is taken back.</summary>
+  <Fact>
+  Public Sub UploadThatBlobStorageRefusesLeavesNoFileRef()
+    OpenDataLayer()
+    Scalar("UPDATE dbo.RemoteServer SET LoginPassword = @p0 WHERE RemoteServerID = 5", Convert.ToBase64String(New Byte(63) {}))
+    Dim source = Path.GetTempFileName()
+    Dim name = "Refused " & Guid.NewGuid().ToString("N")
+
+    Dim upload = FileUploadHelper.UploadFile(source, FileSubType.SalesOrderFile, Nothing, name)
+    Dim blobUpload = BlobUploadHelper.UploadFile(source, FileSubType.SalesOrderFile, Nothing, name)
+
+    Scalar("UPDATE dbo.RemoteServer SET LoginPassword = @p0 WHERE RemoteServerID = 5", HostsFixture.BlobKey)
+    File.Delete(source)
+    Assert.True(upload.IsCriticalError AndAlso blobUpload.IsCriticalError)
+    Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM dbo.FileRef WHERE FileName = @p0", name)))
+  End Sub
+
   ''' <summary>
   ''' FileChecker (88) compares the blob container with the FileRef rows: with IsAutoDelete on RemoteServer 5 a
   ''' blob no FileRef names is deleted, an uploaded file stays, and a FileRef whose blob is missing is reported.

@@ -41,6 +41,7 @@ Namespace Global.GALROREN.Common.Helpers
           ' Only critical upload errors fail the call. Any other upload result is replaced by
           ' success with the FileRef ID.
           If uploadResult.IsCriticalError Then
+            APSV.DataLayer.FileRef.Delete(fileRefID)
             result = uploadResult
           Else
             result = New JobHelperResult(Nothing, fileName, False, fileRefID, Nothing)

@@ -65,6 +65,7 @@ Namespace Global.GALROREN.Common.Helpers
             ' before the upload starts.
             blobStorageHelperResult = blobStorageHelper.UploadFile(fileRefID.ToString(), sourceFilePath, Nothing, BlobMetaData, deleteSourceFile, Nothing)
             If blobStorageHelperResult.IsCriticalError Then
+                APSV.DataLayer.FileRef.Delete(fileRefID)
                 Return New FileUploadHelperResult(blobStorageHelperResult, genericErrorMessage)
             End If
 
