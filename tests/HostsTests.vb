@@ -298,6 +298,20 @@ Public Class HostsTests
     Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM dbo.FileRef WHERE FileName = @p0", name)))
   End Sub
 
+  ''' <summary>Files that differ only in bytes above 127 get different FileRef checksums.</summary>
+  <Fact>
+  Public Sub FilesDifferingInNonAsciiBytesGetDifferentChecksums()
+    Dim first = Path.GetTempFileName(), second = Path.GetTempFileName()
+    File.WriteAllBytes(first, {&H50, &H4B, &HC3, &HA4})
+    File.WriteAllBytes(second, {&H50, &H4B, &HC3, &HB6})
+
+    Dim a = FileInfoHelper.GetFileInformation(first), b = FileInfoHelper.GetFileInformation(second)
+
+    File.Delete(first)
+    File.Delete(second)
+    Assert.NotEqual(a.Checksum, b.Checksum)
+  End Sub
+
   ''' <summary>
   ''' FileChecker (88) compares the blob container with the FileRef rows: with IsAutoDelete on RemoteServer 5 a
   ''' blob no FileRef names is deleted, an uploaded file stays, and a FileRef whose blob is missing is reported.

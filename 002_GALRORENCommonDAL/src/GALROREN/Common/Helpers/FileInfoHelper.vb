@@ -45,9 +45,7 @@ Public Class FileInfoHelper
     End Function
 
     ''' <summary>
-    ''' Compare checksums only with others made by this method. The MD5 hash is taken over the
-    ''' file's text re-encoded as ASCII, and the hash bytes become a string through ASCII as well,
-    ''' not hex.
+    ''' The MD5 hash of the file's bytes as lower-case hex, the form CalcMD5 gives.
     ''' </summary>
     Public Shared Function CalcChecksum(filePath As String) As FileInfoHelperResult
         If Not File.Exists(filePath) Then
@@ -55,17 +53,15 @@ Public Class FileInfoHelper
         End If
         'get file object
         Dim MD5CSP As New System.Security.Cryptography.MD5CryptoServiceProvider
-        'convert picked file to bytes
-        Dim myASCIIEncoding As New System.Text.ASCIIEncoding()
         Try
             ' FileMode.Open throws if the file disappears after the check above; the catches below
             ' turn that into a result.
             Using FS As New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                Using FileReader = New IO.StreamReader(FS)
-                    Dim FileBytes As Byte() = myASCIIEncoding.GetBytes(FileReader.ReadToEnd)
+                Using FileReader = New IO.BinaryReader(FS)
+                    Dim FileBytes As Byte() = FileReader.ReadBytes(CInt(FS.Length))
                     'calculate hash code for file
                     Dim FileHashBytes As Byte() = MD5CSP.ComputeHash(FileBytes)
-                    Return New FileInfoHelperResult(checksum:=myASCIIEncoding.GetString(FileHashBytes))
+                    Return New FileInfoHelperResult(checksum:=BitConverter.ToString(FileHashBytes).Replace("-", "").ToLowerInvariant)
                 End Using
             End Using
         Catch IOEx As IO.IOException
