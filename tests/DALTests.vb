@@ -109,4 +109,18 @@ Public Class DALTests
     Assert.Equal("Test event", read.Data.Rows(0).Field(Of String)(Silos.EventLog.Fields.EVENTNAME))
   End Sub
 
+  ''' <summary>On the web a client invoice is deleted only for a WebUID that passes role and row security.</summary>
+  <Fact>
+  Public Sub ClientInvoiceDeleteOnTheWebWithoutAUserIsRefused()
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+
+    APSV.IsWeb = True
+    Try
+      Assert.False(dal.ClientInvoice.Delete(-1).Success)
+    Finally
+      APSV.IsWeb = False
+    End Try
+  End Sub
+
 End Class

@@ -275,7 +275,7 @@ Public Class API
 
 #Region "Delete Data"
 
-    Public Function Delete(ClientInvoiceID As Integer?, Optional ClientID As Integer? = Nothing) As ProcResult
+    Public Function Delete(ClientInvoiceID As Integer?, Optional ClientID As Integer? = Nothing, Optional WebUID As Integer? = Nothing) As ProcResult
 
         Dim params As New List(Of SqlClient.SqlParameter)
         Dim WebUserName As String = Nothing
@@ -286,6 +286,52 @@ Public Class API
             params.Add(Helpers.ParameterHelper.CreateParameter("ClientInvoiceID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceID))
 
             Dim ret As New ProcResult With {.ProcName = "usp_DeleteClientInvoice", .RootName = "ClientInvoice", .Parameters = params, .ProcType = ProcType.DELETE}
+
+            ' If we are running on the web and no WebUID is passed in then this is an error and the caller is not authorised to get data on this object
+            If APSV.IsWeb AndAlso Not WebUID.HasValue Then
+                ret.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
+                Return ret
+            End If
+
+            ' Security checking is performed whenever a WebUID is passed in
+            If WebUID.HasValue Then
+
+                ' Check that the user attempting to modify this data actually has permission according to their Role Security and Row Security configuration
+                Dim res As Framework.CacheItem
+
+                ' Role Security checking 
+                res = APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+                If Not res.Success Then
+                    ret.Finalise(WebUserName, Nothing, res.ExtendedErrorMessage)
+                    Return ret
+                End If
+
+                WebUserName = res.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.CompositeUserName)
+
+                res = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(839, res.Data.Rows(0).Field(Of Integer)(DBUser_DALSecurity.Fields.UserRoleID))
+                If Not res.Success Then
+                    ret.Finalise(WebUserName, Nothing, res.ExtendedErrorMessage)
+                    Return ret
+                End If
+
+                If GeneralHelpers.IsEmpty(res.Data) Then
+                    ret.Finalise(WebUserName, Nothing, "The current user does not have role security permission to edit this data")
+                    Return ret
+                End If
+
+                ' Row Security checking 
+                res = APSV.DataLayer.RowSecurity.Get(ClientID, WebUID, True, False)
+                If Not res.Success Then
+                    ret.Finalise(WebUserName, Nothing, res.ExtendedErrorMessage)
+                    Return ret
+                End If
+
+                If GeneralHelpers.IsEmpty(res.Data) Then
+                    ret.Finalise(WebUserName, Nothing, "The current user does not have row security permission to edit this data")
+                    Return ret
+                End If
+
+            End If
 
             ' Show the hour glass
             APSV.ShowDALHourGlass?.Invoke()
