@@ -825,4 +825,26 @@ Public Class AssetFlowScreensTests
     Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Asset Check In to close")
   End Sub
 
+  ''' <summary>Asset Query: a search of a serial two assets share, whose Select Asset is cancelled, keeps the asset shown.</summary>
+  <Fact>
+  Public Sub AssetQueryKeepsItsAssetWhenTheSelectorIsCancelled()
+    Dim serial = "AQ-TWIN-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim shown = CInt(Scalar(_db, "INSERT INTO dbo.Asset (AssetSerialNo) VALUES (@p0) RETURNING AssetID", serial & "-1"))
+    Scalar(_db, "INSERT INTO dbo.Asset (AssetSerialNo) VALUES (@p0), (@p0) RETURNING AssetID", serial)
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.Asset_Query.Editor.Fields)(GetType(GALROREN.Main.Screens.Asset_Query.Editor.Configuration),
+                   New GALROREN.Main.Screens.Asset_Query.Editor.SpawnParameters With {.AssetID = shown})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.Asset_Query.Editor.Fields)
+    Dim selector = Ui.OpenDialog(Of GALROREN.Main.Screens.Asset.Selector.Fields)(dialog, Sub()
+                     Dim box = fields.SearchTextBox.Controls(0)
+                     box.Text = serial
+                     GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                   End Sub)
+    selector.BeginInvoke(New Action(Sub() CType(selector.Configuration.Fields, GALROREN.Main.Screens.Asset.Selector.Fields).MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is dialog, "Select Asset to close")
+    Dim kept = Ui.OnUI(dialog, Function() fields.AssetID)
+    dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Asset Query to close")
+    Assert.Equal(CType(shown, Integer?), kept)
+  End Sub
+
 End Class

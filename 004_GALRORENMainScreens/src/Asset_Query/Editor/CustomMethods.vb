@@ -44,9 +44,6 @@ Public Class CustomMethods
 
         With _cfg.Fields
 
-            ' Cleared up front so an empty result leaves no asset and leads to the "is not an
-            ' Asset" message below.
-            .AssetID = Nothing
             If .SearchTextBox.Value IsNot Nothing Then
                 ' Kept here because the box is cleared before the message is built.
                 Dim searchText = CStr(.SearchTextBox.Value)
@@ -64,7 +61,9 @@ Public Class CustomMethods
                     .AssetID = simpleSearchInfo.Data.Rows(0).Field(Of Integer?)(DAL.Silos.Asset_SimpleSearch.Fields.ASSETID)
 
                 ElseIf simpleSearchInfo.IsEmpty Then
-                    ' no records
+                    ' no records: cleared so the "is not an Asset" message below follows. A cancelled
+                    ' selector or an empty box keeps the asset on screen.
+                    .AssetID = Nothing
                 Else
                     Dim screenSearchResult As ScreenResult = App.MainForm.OpenDialog(
                         GetType(Asset.Selector.Configuration),
