@@ -584,6 +584,37 @@ Public Class AssetDestructionScreenTests
     Assert.Equal("DAO-" & mine.SalesOrderID, Scalar(_db, "SELECT string_agg(AssetSerialNo, ',') FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId))
   End Sub
 
+  ''' <summary>Undo Dispatch Approval (All) undoes only the listed approvals: those of the approver, then of the date, filtered on.</summary>
+  <Fact>
+  Public Sub UndoAllUndoesOnlyTheApprovalsOfTheApproverAndDateFilteredOn()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim order = NewOrder(_db, "Undo by approver")
+    Dim serials = {"UDA-" & order.SalesOrderID, "UDB-" & order.SalesOrderID, "UDC-" & order.SalesOrderID}
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serials)
+    Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, 2, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
+    For Each serial In serials
+      Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)), dispatchOrderId, False).Success)
+    Next
+    Dim other = CInt(Scalar(_db, "INSERT INTO dbo.DBUser (UserName, DisplayName, UserInitials, EmailAddress, UserRoleID) VALUES (@p0, 'Other approver', 'OA', 'oa@localhost', 2) RETURNING DBUserID", "oa" & order.SalesOrderID))
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchApprovedByUID = @p0 WHERE AssetSerialNo = @p1", other, serials(1))
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchApprovedDate = current_date - 1 WHERE AssetSerialNo = @p0", serials(2))
+    dal.ExpireAllCache()
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_UndoDispatchApproval.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_UndoDispatchApproval.Details.Configuration), New GALROREN.Main.Screens.SalesOrderLine_UndoDispatchApproval.Details.SpawnParameters With {.DispatchOrderID = dispatchOrderId}, False))
+    Dim onOrder = Function() Scalar(_db, "SELECT coalesce(string_agg(AssetSerialNo, ',' ORDER BY AssetSerialNo), '') FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)
+    For Each shown In {Tuple.Create(CType(other, Integer?), CType(Nothing, Date?), serials(0) & "," & serials(2)), Tuple.Create(CType(Nothing, Integer?), CType(Date.Today.AddDays(-1), Date?), serials(0))}
+      Ui.OnUI(_form, Function()
+                       fields.DispatchApprovedByUIDFilterComboBox.SelectedValue = shown.Item1
+                       fields.DispatchApprovedDateFilterDatePicker.Value = shown.Item2
+                       fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                       Return True
+                     End Function)
+      _form.BeginInvoke(New Action(Sub() fields.SalesOrderLine_UndoDispatchApproval_UndoApproveAllForDispatchButton.ButtonControl.PerformClick()))
+      Answer("Yes", "OK") ' "undo Dispatch Approval for 1 Asset(s)?", then "un-done for 1 Asset(s)"
+      Assert.Equal(shown.Item3, onOrder())
+    Next
+  End Sub
+
   ''' <summary>Answers the message boxes a pressed button shows, one answer a box, in turn.</summary>
   Private Sub Answer(ParamArray answers() As String)
     For Each reply In answers

@@ -244,7 +244,7 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_UndoApproveAllForDispatch(AssetMod
         IsInStorage boolean DEFAULT NULL, IsNotInStorage boolean DEFAULT NULL, LocationID integer DEFAULT NULL,
         ManufacturerID integer DEFAULT NULL, SalesOrderID integer DEFAULT NULL, RepatAssetDecisionID integer DEFAULT NULL,
         HandlingUnitStockLocationName text DEFAULT NULL, CriticalFailureCategoryID integer DEFAULT NULL,
-        ConsignmentClientID integer DEFAULT NULL, StockLocationName text DEFAULT NULL)
+        ConsignmentClientID integer DEFAULT NULL, StockLocationName text DEFAULT NULL, DispatchApprovedByUID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
     v_ids integer[];
@@ -259,7 +259,7 @@ BEGIN
                      AND ($10 IS NULL OR l.salesorderid = $10) AND ($11 IS NULL OR l.repatassetdecisionid = $11)
                      AND ($12 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(l)) = upper(btrim($12)))
                      AND ($13 IS NULL OR l.criticalfailurecategoryid = $13) AND ($14 IS NULL OR l.consignmentclientid = $14)
-                     AND dbo.SalesOrderLine_AtLocation(l, $15));
+                     AND dbo.SalesOrderLine_AtLocation(l, $15) AND ($16 IS NULL OR l.dispatchapprovedbyuid = $16));
     IF cardinality(v_ids) = 0 THEN
         RAISE EXCEPTION '*There are no dispatch approved assets to undo';
     END IF;

@@ -75,6 +75,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
       AND ($8 IS NULL OR t."manufacturerid" = $8)
       AND ($9 IS NULL OR t."salesorderid" = $9)
       AND ($10 IS NULL OR t."dispatchorderid" = $10)
+      AND ($11 IS NULL OR t."dispatchapprovedbyuid" = $11)
       AND ($12 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($12)))
       AND ($13 IS NULL OR t."repatassetdecisionid" = $13)
       AND ($14 IS NULL OR t."criticalfailurecategoryid" = $14)

@@ -44,7 +44,8 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                                 Optional ByVal HandlingUnitStockLocationName As String = Nothing,
                                 Optional ByVal CriticalFailureCategoryID? As Integer = Nothing,
                                 Optional ByVal ConsignmentClientID? As Integer = Nothing,
-                                Optional ByVal StockLocationName As String = Nothing) As ProcResult
+                                Optional ByVal StockLocationName As String = Nothing,
+                                Optional ByVal DispatchApprovedByUID? As Integer = Nothing) As ProcResult
 
             Dim proc As ProcResult
             Dim params As New List(Of Microsoft.Data.SqlClient.SqlParameter)
@@ -74,6 +75,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                 params.Add(ParameterHelper.CreateParameter("CriticalFailureCategoryID", SqlDbType.Int, ParameterDirection.Input, CriticalFailureCategoryID))
                 params.Add(ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID))
                 params.Add(ParameterHelper.CreateParameter("StockLocationName", SqlDbType.VarChar, ParameterDirection.Input, StockLocationName))
+                params.Add(ParameterHelper.CreateParameter("DispatchApprovedByUID", SqlDbType.Int, ParameterDirection.Input, DispatchApprovedByUID))
 
                 'Add the proc to the collection
                 proc = New ProcResult With {

@@ -32,7 +32,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
             Dim pr = Helpers.APSV.DataLayer.SalesOrderLine_UndoApproveAllForDispatch.Execute(fields.AssetModelIDFilterComboBox.SelectedValue,
                                                                                              CStr(fields.AssetSerialNoFilterTextBox.Value),
                                                                                              fields.AssetTypeIDFilterComboBox.SelectedValue,
-                                                                                             Nothing,
+                                                                                             fields.DispatchApprovedDateFilterDatePicker.Value,
                                                                                              fields.DispatchOrderID,
                                                                                              fields.IsInStorageFilterCheckBox.IsChecked.Value,
                                                                                              fields.IsNotInStorageFilterCheckBox.IsChecked.Value,
@@ -43,7 +43,8 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
                                                                                              CStr(fields.HandlingUnitStockLocationNameFilterTextBox.Value),
                                                                                              fields.CriticalFailureCategoryIDFilterComboBox.SelectedValue,
                                                                                              fields.ConsignmentClientIDFilterComboBox.SelectedValue,
-                                                                                             CStr(fields.StockLocationNameFilterTextBox.Value))
+                                                                                             CStr(fields.StockLocationNameFilterTextBox.Value),
+                                                                                             fields.DispatchApprovedByUIDFilterComboBox.SelectedValue)
 
             ' Each step stops at the first failure. If a totals step fails, the undo has already
             ' run but the remaining totals are not recalculated.
