@@ -615,6 +615,32 @@ Public Class AssetDestructionScreenTests
     Next
   End Sub
 
+  ''' <summary>Destruction Certificates filtered by Sales Order No: Sign signs only the listed certificate, that order's.</summary>
+  <Fact>
+  Public Sub SignSignsOnlyTheCertificatesOfTheSalesOrderFilteredOn()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim orders = {NewOrder(_db, "Sign by order"), NewOrder(_db, "Sign by order other")}
+    For Each order In orders
+      Dim cage = NewCage(_db)
+      CheckIn(dal, order.SalesOrderID, cage, "SBO-" & order.SalesOrderID)
+      Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
+      Assert.True(dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False).Success)
+    Next
+    Dim hadImage = CBool(Scalar(_db, "SELECT SignatureImage IS NOT NULL FROM dbo.DBUser WHERE UserName = @p0", DatabaseFixture.User))
+    Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = coalesce(SignatureImage, '\x89504e47'::bytea) WHERE UserName = @p0", DatabaseFixture.User)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.DestructionCertificate.List.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DestructionCertificate.List.Configuration), New GALROREN.Main.Screens.DestructionCertificate.List.SpawnParameters, False))
+    Ui.OnUI(_form, Function()
+                     fields.SalesOrderNoFilterTextBox.Value = CInt(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", orders(0).SalesOrderID))
+                     fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    _form.BeginInvoke(New Action(Sub() fields.DestructionCertificate_SignButton.ButtonControl.PerformClick()))
+    Answer("Yes", "OK") ' "sign these Destruction Certificate(s)?", then "successfully signed"
+    If Not hadImage Then Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = NULL WHERE UserName = @p0", DatabaseFixture.User)
+    Assert.Equal({True, False}, orders.Select(Function(o) CBool(Scalar(_db, "SELECT IsSigned FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", o.ClientID))))
+  End Sub
+
   ''' <summary>Answers the message boxes a pressed button shows, one answer a box, in turn.</summary>
   Private Sub Answer(ParamArray answers() As String)
     For Each reply In answers

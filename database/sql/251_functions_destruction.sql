@@ -332,7 +332,7 @@ END $$;
 -- signature image and the weight as printed; they wait for their files (Signed Pending File), which job 195 makes at once.
 CREATE FUNCTION dbo.usp_ProcessDestructionCertificate_Sign(AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL,
         DBSearchText text DEFAULT NULL, DestroyedDateFrom date DEFAULT NULL, DestroyedDateTo date DEFAULT NULL,
-        DestructionCertificateID integer DEFAULT NULL)
+        DestructionCertificateID integer DEFAULT NULL, SalesOrderNo integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
     v_user text;
@@ -351,7 +351,7 @@ BEGIN
       AND ($6 IS NULL OR c.destructioncertificateid = $6)
       AND ($6 IS NOT NULL OR (($1 IS NULL OR c.assettypeid = $1) AND ($2 IS NULL OR c.consignmentclientid = $2)
            AND ($3 IS NULL OR c.certificatenotext ILIKE '%' || $3 || '%') AND ($4 IS NULL OR c.destroyeddate >= $4)
-           AND ($5 IS NULL OR c.destroyeddate <= $5)));
+           AND ($5 IS NULL OR c.destroyeddate <= $5) AND ($7 IS NULL OR c.salesorderno = $7)));
     IF NOT FOUND THEN
         RAISE EXCEPTION '*There are no unsigned certificates of destruction to sign';
     END IF;

@@ -25,7 +25,7 @@ Public Class API
         _appDbCredentials = appDbCredentials
     End Sub
 
-    Public Function Execute(Optional AssetTypeID As Int32? = Nothing, Optional ConsignmentClientID As Int32? = Nothing, Optional DBSearchText As String = Nothing, Optional DestroyedDateFrom As Date? = Nothing, Optional DestroyedDateTo As Date? = Nothing, Optional DestructionCertificateID As Int32? = Nothing) As ProcResult
+    Public Function Execute(Optional AssetTypeID As Int32? = Nothing, Optional ConsignmentClientID As Int32? = Nothing, Optional DBSearchText As String = Nothing, Optional DestroyedDateFrom As Date? = Nothing, Optional DestroyedDateTo As Date? = Nothing, Optional DestructionCertificateID As Int32? = Nothing, Optional SalesOrderNo As Int32? = Nothing) As ProcResult
 
         Dim procParams As New List(Of SqlParameter)
         Dim procResult As ProcResult
@@ -41,6 +41,7 @@ Public Class API
             procParams.Add(ParameterHelper.CreateParameter("DestroyedDateFrom", SqlDbType.[Date], ParameterDirection.Input, DestroyedDateFrom))
             procParams.Add(ParameterHelper.CreateParameter("DestroyedDateTo", SqlDbType.[Date], ParameterDirection.Input, DestroyedDateTo))
             procParams.Add(ParameterHelper.CreateParameter("DestructionCertificateID", SqlDbType.Int, ParameterDirection.Input, DestructionCertificateID))
+            procParams.Add(ParameterHelper.CreateParameter("SalesOrderNo", SqlDbType.Int, ParameterDirection.Input, SalesOrderNo))
 
             procResult = New ProcResult With {
                 .ProcName = "usp_ProcessDestructionCertificate_Sign",

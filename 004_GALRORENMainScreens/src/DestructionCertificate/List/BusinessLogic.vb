@@ -515,7 +515,8 @@ Public Class BusinessLogic
                 .ConsignmentClientIDFilterComboBox.SelectedValue,
                 .DBSearchTextFilterTextBox.Value,
                 .DestroyedDateFromFilterDatePicker.Value,
-                .DestroyedDateToFilterDatePicker.Value)
+                .DestroyedDateToFilterDatePicker.Value,
+                SalesOrderNo:=.SalesOrderNoFilterTextBox.Value)
 
 
       ' Only non-validation failures are logged; validation failures just show the user message.
