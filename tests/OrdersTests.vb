@@ -498,7 +498,8 @@ Public Class OrdersTests
 
   ''' <summary>Repatriation Transfer: the lines offered are the Repatriated From client's in stock on its own orders that the
   ''' new consignment client owns (its own owner, else its composite owner), for the transfer order; Add All Assets for
-  ''' Transfer adds just those whose tick the list takes: not one pending on the client's Invalid Service Contract Transfer.</summary>
+  ''' Transfer adds just those whose tick the list takes: not one pending on the client's Invalid Service Contract Transfer, nor
+  ''' one outside the handling unit filtered on.</summary>
   <Fact>
   Public Sub RepatriationTransferOffersAndAddsTheNewOwnersLinesInStock()
     Dim dal = OpenDataLayer(_db)
@@ -520,6 +521,8 @@ Public Class OrdersTests
     Assert.Equal({True, True, False}, offered.Select(Function(r) r.Field(Of Boolean)("IsNotPendingTransfer"))) ' the ticks' rule
     Assert.All(offered, Sub(r) Assert.Equal({owner.SalesOrderID, a.SalesOrderID, owner.ClientID}, {r.Field(Of Integer)("SalesOrderID"), r.Field(Of Integer)("CurrentSalesOrderID"), r.Field(Of Integer)("OwnerClientID")}))
 
+    Assert.True(dal.SalesOrderTransferLine_AddAllRepatriation.Execute(SalesOrderID:=owner.SalesOrderID, OwnerClientID:=owner.ClientID, ConsignmentClientID:=a.ClientID, HandlingUnitStockLocationName:="No such unit").Success)
+    Assert.Equal(0L, Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderTransferLine WHERE SalesOrderID = @p0", owner.SalesOrderID)) ' the handling unit filter
     Assert.True(dal.SalesOrderTransferLine_AddAllRepatriation.Execute(SalesOrderID:=owner.SalesOrderID, OwnerClientID:=owner.ClientID, ConsignmentClientID:=a.ClientID).Success)
     Assert.Equal(String.Join(",", serials.Take(2)), Scalar(_db, "SELECT string_agg(AssetSerialNo, ',' ORDER BY SalesOrderLineID) FROM dbo.SalesOrderTransferLine WHERE SalesOrderID = @p0", owner.SalesOrderID))
   End Sub

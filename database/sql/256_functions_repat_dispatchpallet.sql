@@ -192,9 +192,10 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_AddAllRepatriation(AssetMo
         AssetTypeID integer DEFAULT NULL, CurrentSalesOrderID integer DEFAULT NULL, CurrentServiceContractID integer DEFAULT NULL,
         FilterAssetStatusID integer DEFAULT NULL, LocationID integer DEFAULT NULL, ManufacturerID integer DEFAULT NULL,
         SalesOrderID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL, OwnerClientID integer DEFAULT NULL,
-        ConsignmentClientID integer DEFAULT NULL, CriticalFailureCategoryID integer DEFAULT NULL)
+        ConsignmentClientID integer DEFAULT NULL, CriticalFailureCategoryID integer DEFAULT NULL, HandlingUnitStockLocationName text DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
-    SELECT dbo.SalesOrderTransferLine_AddLines($9, dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $4, $5, $6, $7, $8, $10, $11, $12, $13));
+    SELECT dbo.SalesOrderTransferLine_AddLines($9, array(SELECT x FROM unnest(dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $4, $5, $6, $7, $8, $10, $11, $12, $13)) x
+        JOIN dbo.salesorderline l ON l.salesorderlineid = x WHERE $14 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(l)) = upper(btrim($14))));
 $$;
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_AddAllServiceContract(AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL,

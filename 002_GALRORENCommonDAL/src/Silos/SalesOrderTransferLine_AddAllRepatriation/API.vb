@@ -35,7 +35,7 @@ Partial Public Class API
 		_appDbCredentials = appDbCredentials
 	End Sub
 
-	Public Function Execute(Optional AssetModelID? As Integer = Nothing, Optional AssetSerialNo As String = Nothing, Optional AssetTypeID? As Integer = Nothing, Optional CurrentSalesOrderID? As Integer = Nothing, Optional CurrentServiceContractID? As Integer = Nothing, Optional FilterAssetStatusID? As Integer = Nothing, Optional LocationID? As Integer = Nothing, Optional ManufacturerID? As Integer = Nothing, Optional SalesOrderID? As Integer = Nothing, Optional StockCageStockLocationName As String = Nothing, Optional OwnerClientID? As Integer = Nothing, Optional ConsignmentClientID? As Integer = Nothing, Optional CriticalFailureCategoryID? As Integer = Nothing) As ProcResult
+	Public Function Execute(Optional AssetModelID? As Integer = Nothing, Optional AssetSerialNo As String = Nothing, Optional AssetTypeID? As Integer = Nothing, Optional CurrentSalesOrderID? As Integer = Nothing, Optional CurrentServiceContractID? As Integer = Nothing, Optional FilterAssetStatusID? As Integer = Nothing, Optional LocationID? As Integer = Nothing, Optional ManufacturerID? As Integer = Nothing, Optional SalesOrderID? As Integer = Nothing, Optional StockCageStockLocationName As String = Nothing, Optional OwnerClientID? As Integer = Nothing, Optional ConsignmentClientID? As Integer = Nothing, Optional CriticalFailureCategoryID? As Integer = Nothing, Optional HandlingUnitStockLocationName As String = Nothing) As ProcResult
 
 		Dim Parameters As New List(Of SqlParameter)
 		Dim ProcResult As ProcResult
@@ -65,6 +65,7 @@ Partial Public Class API
 			Parameters.Add(ParameterHelper.CreateParameter("OwnerClientID", SqlDbType.Int, ParameterDirection.Input, OwnerClientID))
 			Parameters.Add(ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID))
 			Parameters.Add(ParameterHelper.CreateParameter("CriticalFailureCategoryID", SqlDbType.Int, ParameterDirection.Input, CriticalFailureCategoryID))
+			Parameters.Add(ParameterHelper.CreateParameter("HandlingUnitStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, HandlingUnitStockLocationName))
 
 			ProcResult = New ProcResult() With
 				{

@@ -1418,7 +1418,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
         ' The arguments are read live from the filter controls and fields, not from the last grid
         ' result. The HasNoGridData rule in RefreshState is what keeps the two in step.
-        Dim result As ProcResult = APSV.DataLayer.SalesOrderTransferLine_AddAllRepatriation.Execute(.AssetModelIDFilterComboBox.SelectedValue, .AssetSerialNoFilterTextBox.Value, .AssetTypeIDFilterComboBox.SelectedValue, .CurrentSalesOrderID, .CurrentServiceContractIDFilterComboBox.SelectedValue, .FilterAssetStatusIDFilterComboBox.SelectedValue, .LocationIDFilterComboBox.SelectedValue, .ManufacturerIDFilterComboBox.SelectedValue, .SalesOrderID, .StockCageStockLocationNameFilterTextBox.Value, .OwnerClientIDFilterComboBox.SelectedValue, .ConsignmentClientIDFilterComboBox.SelectedValue, .CriticalFailureCategoryIDFilterComboBox.SelectedValue)
+        Dim result As ProcResult = APSV.DataLayer.SalesOrderTransferLine_AddAllRepatriation.Execute(.AssetModelIDFilterComboBox.SelectedValue, .AssetSerialNoFilterTextBox.Value, .AssetTypeIDFilterComboBox.SelectedValue, .CurrentSalesOrderID, .CurrentServiceContractIDFilterComboBox.SelectedValue, .FilterAssetStatusIDFilterComboBox.SelectedValue, .LocationIDFilterComboBox.SelectedValue, .ManufacturerIDFilterComboBox.SelectedValue, .SalesOrderID, .StockCageStockLocationNameFilterTextBox.Value, .OwnerClientIDFilterComboBox.SelectedValue, .ConsignmentClientIDFilterComboBox.SelectedValue, .CriticalFailureCategoryIDFilterComboBox.SelectedValue, .HandlingUnitStockLocationNameFilterTextBox.Value)
         If Not result.Success Then
           isSuccess = False
           ' Validation failures are only shown to the user; other failures are also logged.
