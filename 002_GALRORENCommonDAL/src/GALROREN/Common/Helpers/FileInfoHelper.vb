@@ -57,12 +57,9 @@ Public Class FileInfoHelper
             ' FileMode.Open throws if the file disappears after the check above; the catches below
             ' turn that into a result.
             Using FS As New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                Using FileReader = New IO.BinaryReader(FS)
-                    Dim FileBytes As Byte() = FileReader.ReadBytes(CInt(FS.Length))
-                    'calculate hash code for file
-                    Dim FileHashBytes As Byte() = MD5CSP.ComputeHash(FileBytes)
-                    Return New FileInfoHelperResult(checksum:=BitConverter.ToString(FileHashBytes).Replace("-", "").ToLowerInvariant)
-                End Using
+                'calculate hash code for file
+                Dim FileHashBytes As Byte() = MD5CSP.ComputeHash(FS)
+                Return New FileInfoHelperResult(checksum:=BitConverter.ToString(FileHashBytes).Replace("-", "").ToLowerInvariant)
             End Using
         Catch IOEx As IO.IOException
             Return New FileInfoHelperResult(IOEx.Message, Nothing, False, Nothing, $"An error occurred while getting a checksum for file '{filePath}'")
