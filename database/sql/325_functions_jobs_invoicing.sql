@@ -3,7 +3,7 @@
 
 -- Silos/ClientInvoice_List: the invoices of the filters given. FilterInvoiceStatusID is a ClientInvoiceStatus: -1 all
 -- not cancelled, -2 all not complete (sent, confirmed or cancelled), 9 the confirmed statements that wait for their file
--- (as ClientInvoice_State in 425; job 766 makes it); Statement Approval Warning (5) and Exceeded (6)
+-- (by ClientInvoice_State in 260; job 766 makes it); Statement Approval Warning (5) and Exceeded (6)
 -- leave out the invoices already e-mailed about it (ClientInvoiceEmail type 1 and 2, as their e-mail jobs save). The frequency
 -- is the client's invoice frequency. InvoiceFromDate and InvoiceToDate bound its period (From Date, To Date); nothing
 -- holds a division, cost centre or invoice file type, so DivisionID, ClientCostCentreID, (Not)InClientInvoiceFileTypeID
@@ -64,9 +64,7 @@ RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
       AND ($10 IS NULL OR t."invoiceref" ILIKE '%' || $10 || '%')
       AND ($11 IS NULL OR CASE $11 WHEN -1 THEN t."invoicestatusid" IS DISTINCT FROM 13
                                    WHEN -2 THEN t."invoicestatusid" IS NULL OR t."invoicestatusid" NOT IN (10, 12, 13)
-                                   WHEN 9 THEN coalesce(t."isstatementconfirmed", false) AND t."statementapprovedtext" IS NULL AND NOT coalesce(t."isstatementcancelled", false)
-                                       AND coalesce((SELECT g."isclientinvoicefilegenerate" FROM dbo."config" g LIMIT 1), false)
-                                       AND NOT EXISTS (SELECT 1 FROM dbo."clientinvoicefile" f WHERE f."clientinvoiceid" = t."clientinvoiceid" AND f."ispdffile")
+                                   WHEN 9 THEN (SELECT s.isstatementconfirmedpendingfile FROM dbo.ClientInvoice_State(t."clientinvoiceid") s)
                                    ELSE t."invoicestatusid" = $11 END)
       AND ($11 IS DISTINCT FROM 5 OR NOT EXISTS (SELECT 1 FROM dbo."clientinvoiceemail" e WHERE e."clientinvoiceid" = t."clientinvoiceid" AND e."clientinvoiceemailtypeid" = 1))
       AND ($11 IS DISTINCT FROM 6 OR NOT EXISTS (SELECT 1 FROM dbo."clientinvoiceemail" e WHERE e."clientinvoiceid" = t."clientinvoiceid" AND e."clientinvoiceemailtypeid" = 2))

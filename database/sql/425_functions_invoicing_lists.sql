@@ -121,32 +121,6 @@ RETURNS SETOF dbo."usp_getclientinvoicestatus_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.clientinvoicestatusid
 $$;
 
--- The flags of a statement the Client Statement/Invoice screen, its document and the jobs decide by: an approved (or sent)
--- statement is complete and becomes the invoice, due after the client's credit days (else the default's); a confirmed
--- statement not approved is past its approval warning, then its final limit, after the client's days from its
--- confirmation; with statement files generated, a confirmed statement waits for its file.
-CREATE FUNCTION dbo.ClientInvoice_State(ClientInvoiceID integer)
-RETURNS TABLE (iscomplete boolean, isinvoice boolean, invoiceduedate date, isstatementapprovalwarning boolean,
-               isstatementapprovalexceeded boolean, isstatementconfirmedpendingfile boolean, invoicefrequencyname text,
-               ismanufacturerclient boolean, clientinvoicefootertext text) LANGUAGE sql STABLE AS $$
-    SELECT s.complete, s.complete AND NOT coalesce(c.isstatementcancelled, false),
-           CASE WHEN s.complete THEN c.invoicedate + coalesce(k.creditdays, (SELECT g.clientinvoicedefaultcreditdays FROM dbo.config g LIMIT 1), 0) END,
-           coalesce(s.awaiting AND current_date >= s.confirmed + k.statementapprovalwarningdays
-                    AND NOT coalesce(current_date >= s.confirmed + k.statementapprovalfinallimitdays, false), false),
-           coalesce(s.awaiting AND current_date >= s.confirmed + k.statementapprovalfinallimitdays, false),
-           s.awaiting AND coalesce((SELECT g.isclientinvoicefilegenerate FROM dbo.config g LIMIT 1), false)
-               AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoicefile f WHERE f.clientinvoiceid = c.clientinvoiceid AND f.ispdffile),
-           coalesce(c.invoicefrequencyname, (SELECT f.invoicefrequencyname FROM dbo.invoicefrequency f WHERE f.invoicefrequencyid = k.invoicefrequencyid)),
-           coalesce(k.ismanufacturer, false), k.invoicefootertext
-    FROM dbo.clientinvoice c
-    LEFT JOIN dbo.client k ON k.clientid = c.clientid
-    CROSS JOIN LATERAL (SELECT c.statementapprovedtext IS NOT NULL OR coalesce(c.isinvoicesent, false) AS complete,
-                               coalesce(c.isstatementconfirmed, false) AND c.statementapprovedtext IS NULL
-                                   AND NOT coalesce(c.isstatementcancelled, false) AS awaiting,
-                               coalesce(to_date(left(c.statementconfirmedtext, 10), 'DD/MM/YYYY'), c.statementdate) AS confirmed) s
-    WHERE c.clientinvoiceid = $1
-$$;
-
 -- Silos/ClientInvoiceJournal (the statement's Journal tab): once approved, the invoice's amounts by nominal code, a line's
 -- amount to credit (a credit line's to debit), on the invoice date.
 CREATE TYPE dbo."usp_getclientinvoicejournal_row" AS ("clientinvoiceid" integer, "clientinvoicejournalid" integer, "creditamtexcvat" numeric, "debitamtexcvat" numeric, "journaldate" date, "nominalfullname" text);
